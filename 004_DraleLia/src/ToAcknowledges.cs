@@ -1,0 +1,60 @@
+using System.Reflection;
+using de.renvonex.common.swbase;
+using log4net;
+
+
+namespace DraleLia
+{
+	/// <summary>
+	/// Summary description for ToAcknowledges.
+	/// </summary>
+	public class ToAcknowledges : SWBaseObjects
+	{
+		private static ILog log = LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType);
+
+		
+		public ToAcknowledges() : base("DraleLia.ToAcknowledge")
+		
+		{
+			InitBlock();
+			if(log.IsDebugEnabled) log.Debug("ToAcknowledges is instantiated");
+   
+			FieldDefs.Tablename = "tblToAcknowledge";
+
+			FieldDefs.add("idToAcknowledge",EDataTypes.INTEGER,4,false);
+			FieldDefs.add("idxWASRequest",EDataTypes.INTEGER,1,false);
+			FieldDefs.add("idxWASActivation",EDataTypes.INTEGER,1,false);
+			FieldDefs.add("idxHistory",EDataTypes.INTEGER,1,false);
+			FieldDefs.add("AckType",EDataTypes.INTEGER,1,false);			
+			FieldDefs.add("Ticket",EDataTypes.STRING,1,true,255);
+			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
+			 			
+		}
+		private void InitBlock()
+		{
+			
+			
+		}
+	
+    		
+		/// <summary>
+		/// Do all rollbacks
+		/// </summary>
+		public int doAllRollbacks(SJDBProperty dbp)
+		{
+			int iResult = 0;
+			int result;
+			foreach(ToAcknowledge ack in this)
+			{
+				result = ack.doRollback(dbp);
+				// Keeps the first nonzero code; later failures are only logged.
+				if (iResult == 0)
+					iResult = result;
+			}
+			return iResult;
+		}
+	}
+}

@@ -1,0 +1,61 @@
+using System.Reflection;
+using de.renvonex.common.swbase;
+using log4net;
+
+
+namespace DraleLia
+{
+	/// <summary>
+	/// Summary description for WASActivations.
+	/// </summary>
+	public class WASActivations : SWBaseObjects
+	{
+		private static ILog log = LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType);
+
+		
+		/// <summary>
+		/// Maps WASActivation objects to tblWASActivation with the fields below.
+		/// </summary>
+		public WASActivations() : base("DraleLia.WASActivation")
+		
+		{
+			InitBlock();
+			if(log.IsDebugEnabled) log.Debug("WASActivations is instantiated");
+   
+			FieldDefs.Tablename = "tblWASActivation";
+
+			FieldDefs.add("idWASActivation",EDataTypes.INTEGER,4,false);
+			FieldDefs.add("Projectname",EDataTypes.STRING,1,true,50);
+			FieldDefs.add("ModuleID",EDataTypes.STRING,1,true,50);
+			FieldDefs.add("Keytype",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("Entrykey",EDataTypes.STRING,1,true,255);
+			FieldDefs.add("IsLocked",EDataTypes.BOOLEAN,1,true);
+			FieldDefs.add("Tries",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("MaxTries",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("CheckLicenceDays",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
+			 			
+		}
+		private void InitBlock()
+		{
+			
+			
+		}
+	
+		/// <summary>
+		/// Removes a try only for activations whose AckType is ACK_ROLLBACK.
+		/// </summary>
+		public bool doRollbackByAcknowledge(SJDBProperty dbp)
+		{
+			bool bResult = true;
+			foreach (WASActivation activation in this)
+				if (activation.getFieldByName("AckType").AsInteger == AckType.ACK_ROLLBACK)
+					bResult = bResult && activation.removeTry(dbp);
+			return bResult;
+
+		}
+	}
+}

@@ -1,0 +1,134 @@
+using System.Reflection;
+using de.renvonex.common.swbase;
+using log4net;
+
+using System.Collections;
+
+
+namespace DraleLia
+{
+	/// <summary>
+	/// Summary description for WASRequests.
+	/// </summary>
+	public class WASRequests : SWBaseObjects
+	{
+		private static ILog log = LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType);
+
+		
+		public WASRequests() : base("DraleLia.WASRequest")
+		
+		{
+			InitBlock();
+			if(log.IsDebugEnabled) log.Debug("Activations is instantiated");
+   
+			FieldDefs.Tablename = "tblWASRequest";
+
+			FieldDefs.add("idWASRequest",EDataTypes.INTEGER,4,false);
+			FieldDefs.add("Projectname",EDataTypes.STRING,1,true,50);
+			FieldDefs.add("LicenceID",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("eMail",EDataTypes.STRING,1,true,255);	
+
+			FieldDefs.add("TheKey",EDataTypes.STRING,1,true,255);
+			FieldDefs.add("FileVersion",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("FileDate",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("LPVersion",EDataTypes.STRING,1,true,50);	
+			FieldDefs.add("Customername",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("OEMname",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("RunNo",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("ModuleID",EDataTypes.STRING,1,true,50);	
+			FieldDefs.add("IPAddress",EDataTypes.STRING,1,true,50);	
+			FieldDefs.add("RequestTime",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("Ticket",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("Requesttype",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("Result",EDataTypes.INTEGER,1,true);
+			FieldDefs.add("Hostname",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
+			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("idxHistory",EDataTypes.INTEGER,32,false);
+					 
+		}
+		private void InitBlock()
+		{
+			
+			
+		}
+	
+    		
+		/// <summary>
+		/// Read all data of this collection
+		/// </summary>
+		public bool readAllData(SJDBProperty dbp)
+		{
+			// Stops at the first request whose sub-objects cannot be read.
+			bool bResult = true;
+			for (int i = 0; i < this.Count; i++)
+			{
+				bResult = bResult && ((WASRequest)this[i]).readAllData(dbp);
+				if(!bResult)
+				{
+					log.Error("WASRequests.readAllData failed.");				
+					bResult = false;
+					break;
+				}
+			}
+			return bResult;
+		}
+	
+		/// <summary>
+		/// deactivates histories for the WASRequests in this collection
+		/// </summary>
+		/// <returns> 0 or errorcode</returns>
+		public int deactivateHistories(SJDBProperty dbp, ToAcknowledge ack)
+		{
+			int iResult = 0;
+			ack.getFieldByName("idxHistory").AsInteger = 0;
+			for (int i = 0; i < this.Count; i++)
+			{
+				Histories hists = new Histories();
+				// A request whose histories cannot be read is skipped and does not change the
+				// result.
+				if(hists.readCollFromDB(dbp, "select * from tblHistory where idxWASRequest = " 
+					+ ((WASRequest)this[i]).getFieldByName("idWASRequest").AsInteger))
+				{
+					foreach(History hist in hists)
+						if(hist.getFieldByName("Active").AsInteger == Activestates.ACTIVE.Value)
+						{
+							if (ack.getFieldByName("idxHistory").AsInteger == 0)
+								ack.getFieldByName("idxHistory").AsInteger = hist.getFieldByName("idHistory").AsInteger;
+							hist.getFieldByName("Active").AsInteger = Activestates.NOT_ACTIVE.Value;
+							// The whole collection is stored after each change. On failure, break
+							// leaves only the inner loop, so the next request is still processed
+							// while 3008 stays the result.
+							if (!hists.storeCollInDB(dbp))
+							{
+								iResult = 3008;
+								break;
+							}
+						}
+				}
+			}
+			return iResult;
+		}
+		/// <summary>
+		/// Check all items in this list and store numbers for those which match the information given
+		/// </summary>
+		/// <returns>filters the arbitrary collection</returns>
+		public bool filterForThisWASRequest(WASRequest act, ArrayList alCheckInstCodeTypes, 
+			int iMinIdenticalInstcodes, bool notContained, bool ignoreLocalInstCodes)
+		{
+			bool bResult = true;
+			// Going backwards lets RemoveAt run without shifting items not yet visited.
+			for(int i = this.Count - 1; i >= 0 ; i--)
+			{
+				bool bMtch = ((WASRequest)this[i]).matches(act, alCheckInstCodeTypes, iMinIdenticalInstcodes, ignoreLocalInstCodes);
+				// With notContained false only the matches stay; with true only the non-matches
+				// stay. Always returns true.
+				if(bMtch != notContained)
+					this.RemoveAt(i);
+			}
+			return bResult;
+		}
+	}
+}

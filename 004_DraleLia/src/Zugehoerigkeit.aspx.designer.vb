@@ -1,0 +1,80 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace DraleLia
+Partial Public Class Zugehoerigkeit
+    
+    '''<summary>
+    '''Head1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
+    
+    '''<summary>
+    '''form1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    
+    '''<summary>
+    '''ScriptManager1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents ScriptManager1 As Global.Telerik.Web.UI.RadScriptManager
+    
+    '''<summary>
+    '''Header1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents Header1 As Global.Header1
+    
+    '''<summary>
+    '''Menu1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents Menu1 As Global.Menu1
+    
+    '''<summary>
+    '''RadGrid1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents RadGrid1 As Global.Telerik.Web.UI.RadGrid
+    
+    '''<summary>
+    '''SqlDataSource1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents SqlDataSource1 As Global.System.Web.UI.WebControls.SqlDataSource
+    
+    '''<summary>
+    '''Footer1 Steuerelement.
+    '''</summary>
+    '''<remarks>
+    '''Automatisch generiert.
+    '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
+    '''</remarks>
+    Protected WithEvents Footer1 As Global.Footer
+End Class
+End Namespace
