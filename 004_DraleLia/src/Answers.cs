@@ -16,16 +16,16 @@ namespace DraleLia
 			FieldDefs.Tablename = "tblAnswer";
 	
 			//defaultvalues for the handled atrribute itypes
-			FieldDefs.add("idAnswer"        ,dataTypes.dtInteger,   fieldub.UB4, false);    
-			FieldDefs.add("idxWASRequest"   ,dataTypes.dtInteger,   fieldub.UB1, false ); 
-			FieldDefs.add("Sentkey"			,dataTypes.dtString,    fieldub.UB1, true, 255 ); 
-			FieldDefs.add("Keytype"			,dataTypes.dtInteger,   fieldub.UB1, true ); 
-			FieldDefs.add("IsAcknowledged"	,dataTypes.dtBit,       fieldub.UB1, true ); 
+			FieldDefs.add("idAnswer"        ,SWBaseConstants.INTEGER,   SWBaseConstants.FT_DBKEYID, false);    
+			FieldDefs.add("idxWASRequest"   ,SWBaseConstants.INTEGER,   SWBaseConstants.FT_DATABASE, false ); 
+			FieldDefs.add("Sentkey"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 255 ); 
+			FieldDefs.add("Keytype"			,SWBaseConstants.INTEGER,   SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("IsAcknowledged"	,SWBaseConstants.BOOLEAN,       SWBaseConstants.FT_DATABASE, true ); 
 
-			FieldDefs.add("Created"			,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("CreatedBy"       ,dataTypes.dtString,    fieldub.UB1, true, 40 ); 
-			FieldDefs.add("Modified"		,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("ModifiedBy"      ,dataTypes.dtString,    fieldub.UB1, true, 40 ); 
+			FieldDefs.add("Created"			,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("CreatedBy"       ,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 40 ); 
+			FieldDefs.add("Modified"		,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("ModifiedBy"      ,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 40 ); 
 		}
 	}
 }

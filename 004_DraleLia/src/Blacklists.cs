@@ -16,14 +16,14 @@ namespace DraleLia
 			FieldDefs.Tablename = "tblBlacklist";
 	
 			//defaultvalues for the handled atrribute itypes
-			FieldDefs.add("idBlacklist"     ,dataTypes.dtInteger,   fieldub.UB4, false);    
+			FieldDefs.add("idBlacklist"     ,SWBaseConstants.INTEGER,   SWBaseConstants.FT_DBKEYID, false);    
 
-			FieldDefs.add("Projectname"     ,dataTypes.dtString,    fieldub.UB1, true, 255);	
-			FieldDefs.add("Condition"       ,dataTypes.dtString,    fieldub.UB1, true, 255);	
-			FieldDefs.add("Created"			,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("CreatedBy"		,dataTypes.dtString,    fieldub.UB1, true, 40 ); 
-			FieldDefs.add("Modified"		,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("ModifiedBy"		,dataTypes.dtString,    fieldub.UB1, true, 40 ); 
+			FieldDefs.add("Projectname"     ,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 255);	
+			FieldDefs.add("Condition"       ,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 255);	
+			FieldDefs.add("Created"			,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("CreatedBy"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 40 ); 
+			FieldDefs.add("Modified"		,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("ModifiedBy"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true, 40 ); 
 		}
 	}
 }

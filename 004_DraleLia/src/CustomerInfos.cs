@@ -21,38 +21,38 @@ namespace DraleLia
 			FieldDefs.Tablename = "tblCustomerInfo";
 	
 			//defaultvalues for the handled atrribute itypes
-			FieldDefs.add("idCustomerInfo"	,dataTypes.dtInteger,   fieldub.UB4, true    ) ; // Primary Key - only required for addRow of this table
-			FieldDefs.add("idxWASActivation"        ,dataTypes.dtInteger,    fieldub.UB1, true    ) ;
-			FieldDefs.add("CompanyName"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("FirstName"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("LastName"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Salutation"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("AcademicTitle"	,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("JobTitle"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("StreetAddress1"	,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("StreetAddress2"	,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("ZIP"				,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("City"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("State"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Country"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Phone1"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Phone2"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("eMail"			,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Language"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("WebAddress"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Newsletter1"		,dataTypes.dtBit,       fieldub.UB1, true) ; 
-			FieldDefs.add("Newsletter2"		,dataTypes.dtBit,       fieldub.UB1, true) ; 
-			FieldDefs.add("Newsletter3"		,dataTypes.dtBit,       fieldub.UB1, true) ; 
-			FieldDefs.add("Newsletter4"		,dataTypes.dtBit,       fieldub.UB1, true) ; 
-			FieldDefs.add("Customer1"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
-			FieldDefs.add("Customer2"		,dataTypes.dtString,    fieldub.UB1, true,250) ; 
+			FieldDefs.add("idCustomerInfo"	,SWBaseConstants.INTEGER,   SWBaseConstants.FT_DBKEYID, true    ) ; // Primary Key - only required for addRow of this table
+			FieldDefs.add("idxWASActivation"        ,SWBaseConstants.INTEGER,    SWBaseConstants.FT_DATABASE, true    ) ;
+			FieldDefs.add("CompanyName"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("FirstName"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("LastName"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Salutation"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("AcademicTitle"	,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("JobTitle"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("StreetAddress1"	,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("StreetAddress2"	,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("ZIP"				,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("City"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("State"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Country"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Phone1"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Phone2"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("eMail"			,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Language"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("WebAddress"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Newsletter1"		,SWBaseConstants.BOOLEAN,       SWBaseConstants.FT_DATABASE, true) ; 
+			FieldDefs.add("Newsletter2"		,SWBaseConstants.BOOLEAN,       SWBaseConstants.FT_DATABASE, true) ; 
+			FieldDefs.add("Newsletter3"		,SWBaseConstants.BOOLEAN,       SWBaseConstants.FT_DATABASE, true) ; 
+			FieldDefs.add("Newsletter4"		,SWBaseConstants.BOOLEAN,       SWBaseConstants.FT_DATABASE, true) ; 
+			FieldDefs.add("Customer1"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
+			FieldDefs.add("Customer2"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,250) ; 
 
-			FieldDefs.add("EntryKey"		,dataTypes.dtString,    fieldub.UB1, true,255) ; 
-			FieldDefs.add("Projectname"		,dataTypes.dtString,    fieldub.UB1, true,50 ); 
-			FieldDefs.add("Created"			,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("CreatedBy"		,dataTypes.dtString,    fieldub.UB1, true,40 ); 
-			FieldDefs.add("Modified"		,dataTypes.dtDateTime,  fieldub.UB1, true ); 
-			FieldDefs.add("ModifiedBy"		,dataTypes.dtString,    fieldub.UB1, true,40 ); 
+			FieldDefs.add("EntryKey"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,255) ; 
+			FieldDefs.add("Projectname"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,50 ); 
+			FieldDefs.add("Created"			,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("CreatedBy"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,40 ); 
+			FieldDefs.add("Modified"		,SWBaseConstants.TIMESTAMP,  SWBaseConstants.FT_DATABASE, true ); 
+			FieldDefs.add("ModifiedBy"		,SWBaseConstants.VARCHAR,    SWBaseConstants.FT_DATABASE, true,40 ); 
 		}
 	}
 }

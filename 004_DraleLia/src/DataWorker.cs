@@ -13,6 +13,14 @@ namespace DraleLia
 	/// </summary>
 	public class DataWorker
 	{
+		/// <summary>Key types of the generator's keys.</summary>
+		public enum LP_KEYTYPES
+		{
+			DRALELIA_KEYTYPE_STANDARD = 0,
+			DRALELIA_KEYTYPE_DEMO = 1,
+			DRALELIA_KEYTYPE_CAMPUS = 2
+		}
+
 		private SJDBProperty        dbp = null;
 		private WASRequests         reqs = null;
 		public WASRequest           req = null;
@@ -75,7 +83,7 @@ namespace DraleLia
 				acks.Add(ack);
 				// Starts as AT_None; later steps set a real type, and only then does storeAll
 				// write the acknowledgement.
-				ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_None;
+				ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_NONE;
 				ack.getFieldByName("idxWASRequest").AsInteger = req.getFieldByName("idWASRequest").AsInteger;
 				answs = new Answers();
 				acts = new WASActivations();
@@ -184,7 +192,7 @@ namespace DraleLia
 							}
 						}
 						if (iret==0)
-							if (ack.getFieldByName("AckType").AsInteger != (int) E_AckType.AT_None)
+							if (ack.getFieldByName("AckType").AsInteger != DraleLiaConstants.ACK_NONE)
 							{
 								log.Debug("" + acks.Count + " records of ToAcknowledges...");
 								if (!acks.storeCollInDB(dbp))
@@ -278,7 +286,7 @@ namespace DraleLia
 			// activation is inserted.
 			hist.getFieldByName("idxWASActivation").AsInteger = -1;
 			hist.getFieldByName("Try").AsInteger = 1;
-			ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_NewActivation;
+			ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_STANDARD_NEW;
 			return true;
 		}
 
@@ -287,7 +295,7 @@ namespace DraleLia
 			// Uses the first row only; a preceding lookup must have found at least one activation.
 			act = (WASActivation) acts[0];
 			hist.getFieldByName("idxWASActivation").AsInteger = act.getFieldByName("idWASActivation").AsInteger;
-			ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_ReActivation;
+			ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_STANDARD;
 			return 0;
 		}
 
@@ -318,7 +326,7 @@ namespace DraleLia
 			hist.getFieldByName("idxWASActivation").AsInteger = -1;
 			hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
 			hist.getFieldByName("Result").AsInteger = res;
-			hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_WaitingForAck;
+			hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
 			return bRet;
 		}
 
@@ -330,13 +338,13 @@ namespace DraleLia
 			bool bRet = true;
 			hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
 			hist.getFieldByName("Result").AsInteger = res;
-			hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_WaitingForAck;
+			hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
 			// Both a re-activation and a new activation become AT_NewActivationErr; any other type
 			// is left unchanged and logged.
-			if (ack.getFieldByName("AckType").AsInteger == (int) E_AckType.AT_ReActivation)
-				ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_NewActivationErr;
-			else if (ack.getFieldByName("AckType").AsInteger == (int) E_AckType.AT_NewActivation)
-				ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_NewActivationErr;
+			if (ack.getFieldByName("AckType").AsInteger == DraleLiaConstants.ACK_STANDARD)
+				ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_STANDARD_REACTIVATION;
+			else if (ack.getFieldByName("AckType").AsInteger == DraleLiaConstants.ACK_STANDARD_NEW)
+				ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_STANDARD_REACTIVATION;
 			else
 				log.Error("Unexpected AckType in enterHistoryWithoutTry");
 			return bRet;
@@ -374,13 +382,13 @@ namespace DraleLia
 			string regname, int usedCopyProtection, string instcode, WebProject proj, 
 			ref string keys, ref string errormessage)
 		{
-			int			iret = (int) E_ReturnCode.NO_ERROR;
+			int			iret = DraleLiaConstants.lpwNoError;
 			try
 			{
 				// Defaults for the history: licence renewed and not waiting for acknowledgement.
 				// Later branches override these.
-				setHistResult((int) E_ReturnCode.CODE_002_LPACT_LICENCE_RENEWED);
-				setHistActive((int) E_ActiveMode.AM_NotWaitingForAck);
+				setHistResult(DraleLiaConstants.HIST_CHECKLICENCE_SUCC);
+				setHistActive(DraleLiaConstants.HIST_ACTIVE_NEVER);
 
 				//Search for Activations in db
 				if (acts.readCollFromDB(dbp, getSQLforLicenceEntry(project, entrykey)))
@@ -388,20 +396,20 @@ namespace DraleLia
 					if (acts.Count > 0)
 					{
 						act = (WASActivation) acts[0];
-						ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_RenewNextCheck;
+						ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_CHECKLIC;
 						hist.getFieldByName("idxWASActivation").AsInteger = 
 							act.getFieldByName("idWASActivation").AsInteger;
 					}
 					else
 					{
 						log.Debug("New Licence-WASActivation to insert...");
-						ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_NewLicence;
+						ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_CHECKLIC_NEW;
 						act = new WASActivation();
 						act.initObject(acts);
 						acts.Add(act);
 						act.getFieldByName("Projectname").AsString = project;
 						act.getFieldByName("ModuleID").AsString = "Licence";
-						act.getFieldByName("Keytype").AsInteger = (int) E_KeyType.KT_NonSerial;
+						act.getFieldByName("Keytype").AsInteger = DraleLiaConstants.KEYTYPE_CHECKLICENCE;
 						act.getFieldByName("Entrykey").AsString = entrykey;
 						act.getFieldByName("IsLocked").AsBoolean = false;
 						// A licence entry created here starts with 0 tries, unlike
@@ -416,7 +424,7 @@ namespace DraleLia
 				else
 				{
 					log.Error("Error at reading from tblWASActivation");
-					iret = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+					iret = DraleLiaConstants.lpwDatabaseError;
 					// CERR_009 is set before the throw, so the catch block keeps it instead of
 					// replacing it with CERR_998.
 					throw (new Exception("Error at reading from tblWASActivation"));
@@ -425,10 +433,10 @@ namespace DraleLia
 				if (act.getFieldByName("IsLocked").AsBoolean)
 				{
 					log.Debug("WASActivation is locked. Freeze licence...");
-					iret = (int) E_ReturnCode.CERR_018_ENTRYKEY_LOCKED;
-					setHistResult((int) E_LPActCode.LC_003_LICENCE_LOCKED);
-					setHistActive((int) E_ActiveMode.AM_AutoClosed);
-					ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_RenewNextCheckErr;
+					iret = DraleLiaConstants.lpwKeyIsLocked;
+					setHistResult(DraleLiaConstants.HIST_CHECKLICENCE_FREEZE);
+					setHistActive(DraleLiaConstants.HIST_ACTIVE_NO);
+					ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_CHECKLIC_FREEZE;
 				}
 				else
 				{
@@ -441,7 +449,7 @@ namespace DraleLia
 						" from tblWASRequest a, tblHistory h" +
 						" where h.idxWASActivation = " + act.getFieldByName("idWASActivation").AsInteger +
 						" and h.idxWASRequest = a.idWASRequest" +
-						" and h.Active = " + (int) E_ActiveMode.AM_WaitingForAck +
+						" and h.Active = " + DraleLiaConstants.HIST_ACTIVE_YES +
 						" order by a.idWASRequest"))
 					{
 						if (reqsSameInfo.readAllData(dbp))
@@ -454,10 +462,10 @@ namespace DraleLia
 							if (reqsSameInfo.Count > 0)
 							{
 								//This is a re-activation
-								iret = (int) E_ReturnCode.NO_ERROR;
+								iret = DraleLiaConstants.lpwNoError;
 								hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
-								hist.getFieldByName("Result").AsInteger = (int) E_LPActCode.LC_002_LICENCE_RENEWED;
-								hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_WaitingForAck;
+								hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_CHECKLICENCE_SUCC;
+								hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
 							}
 							else
 							{
@@ -476,36 +484,36 @@ namespace DraleLia
 								{
 									case -1:
 										log.Info("No more tries for that key allowed");
-										iret = (int) E_ReturnCode.CERR_010_ENTRYKEY_TOO_MANY;
+										iret = DraleLiaConstants.lpwKeyAlreadyUsed;
 										break;
 									case -2:
 										log.Info("This key is locked");
-										iret = (int) E_ReturnCode.CERR_018_ENTRYKEY_LOCKED;
+										iret = DraleLiaConstants.lpwKeyIsLocked;
 										break;
 									case -3:
 										log.Warn("Unknown error in CheckKeyOk");
-										iret = (int) E_ReturnCode.CERR_010_ENTRYKEY_TOO_MANY;
+										iret = DraleLiaConstants.lpwKeyAlreadyUsed;
 										break;
 									case 1:
 										log.Debug("Infinite usage of key");
 										hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
-										hist.getFieldByName("Result").AsInteger = (int) E_LPActCode.LC_002_LICENCE_RENEWED;
-										hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_WaitingForAck;
+										hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_CHECKLICENCE_SUCC;
+										hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
 										break;
 									case 0:
 										log.Debug("Key can be used (another time)");
 										act.getFieldByName("Tries").AsInteger = act.getFieldByName("Tries").AsInteger + 1;
 										hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
-										hist.getFieldByName("Result").AsInteger = (int) E_LPActCode.LC_002_LICENCE_RENEWED;
-										hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_WaitingForAck;
+										hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_CHECKLICENCE_SUCC;
+										hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
 										break;
 									default:
 										log.Debug("Unknown returncode of checkKeyok: " + retCode);
-										iret = (int) E_ReturnCode.CERR_998_UNKNOWN;
+										iret = DraleLiaConstants.lpwUnhandledError;
 										break;
 								}
 							}
-							if (iret == (int) E_ReturnCode.NO_ERROR)
+							if (iret == DraleLiaConstants.lpwNoError)
 							{
 								//Find out the days
 								int iThisCheckLicenceDays = 0;
@@ -544,7 +552,7 @@ namespace DraleLia
 									string		deliverydb = "";
 									int algerr = alg.execALG(proj.GeneratorPath, proj.GeneratorApp, proj.GeneratorConfig, 
 										product, regname, instcode, usedCopyProtection, ref algk, ref deliverydb);
-									if (algerr == (int) E_ReturnCode.NO_ERROR)
+									if (algerr == DraleLiaConstants.lpwNoError)
 									{
 										string	activations = "";
 										iret = algk.returnAndProtocollAnswerKeys(dbp, this, ref activations);
@@ -566,14 +574,14 @@ namespace DraleLia
 						{
 							//Error at reading InstCodes
 							log.Error("Error at reading InstCode date for Activations");
-							iret = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+							iret = DraleLiaConstants.lpwDatabaseError;
 						}
 					}
 					else
 					{
 						//Error at reading WASRequests
 						log.Error("Error at reading from tblWASRequest");
-						iret = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+						iret = DraleLiaConstants.lpwDatabaseError;
 					}
 				}
 					
@@ -583,19 +591,19 @@ namespace DraleLia
 				log.Error("processCheckLicence failed.", e);
 				// An exception keeps any error code already set and reports CERR_998 only if none
 				// was set.
-				if (iret == (int) E_ReturnCode.NO_ERROR)
-					iret = (int) E_ReturnCode.CERR_998_UNKNOWN;
+				if (iret == DraleLiaConstants.lpwNoError)
+					iret = DraleLiaConstants.lpwUnhandledError;
 			}
 			// Only success and a locked key keep their acknowledgement type; every other error
 			// clears it, so storeAll writes no acknowledgement.
 			switch (iret)
 			{
-				case (int) E_ReturnCode.NO_ERROR:
+				case DraleLiaConstants.lpwNoError:
 					break;
-				case (int) E_ReturnCode.CERR_018_ENTRYKEY_LOCKED:
+				case DraleLiaConstants.lpwKeyIsLocked:
 					break;
 				default:
-					ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_None;
+					ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_NONE;
 					break;
 			}
 			return iret;
@@ -606,9 +614,9 @@ namespace DraleLia
 		/// </summary>
 		public int processDeactivateLicence(string project, string entrykey, WebProject proj)
 		{
-			int	err = (int) E_ReturnCode.NO_ERROR;
-			setHistResult((int) E_ReturnCode.CODE_004_LPACT_LICENCE_DEACTIVATED);
-			setHistActive((int) E_ActiveMode.AM_NotWaitingForAck);
+			int	err = DraleLiaConstants.lpwNoError;
+			setHistResult(DraleLiaConstants.HIST_DEACTIVATELICENCE_SUCC);
+			setHistActive(DraleLiaConstants.HIST_ACTIVE_NEVER);
 			// If the key is unknown or the read fails, onlyStoreRequest makes storeAll write only
 			// the request.
 			if (acts.readCollFromDB(dbp, getSQLforLicenceEntry(project, entrykey)))
@@ -616,7 +624,7 @@ namespace DraleLia
 				if (acts.Count > 0)
 				{
 					act = (WASActivation) acts[0];
-					ack.getFieldByName("AckType").AsInteger = (int) E_AckType.AT_DeactivateInform;
+					ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_DEACTIVATELIC;
 					ack.getFieldByName("idxWASActivation").AsInteger = act.getFieldByName("idWASActivation").AsInteger;
 					hist.getFieldByName("idxWASActivation").AsInteger = 
 						act.getFieldByName("idWASActivation").AsInteger;
@@ -625,14 +633,14 @@ namespace DraleLia
 				else
 				{
 					log.Debug("Licence entrykey to deactivate not found.");
-					err = (int) E_ReturnCode.CERR_015_ENTRYKEY_UNKNOWN;
+					err = DraleLiaConstants.lpwKeyDoesNotExist;
 					onlyStoreRequest = true;
 				}
 			}
 			else
 			{
 				log.Error("Error at reading from tblWASActivation");
-				err = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+				err = DraleLiaConstants.lpwDatabaseError;
 				onlyStoreRequest = true;
 			}
 			if (err == 0)
@@ -644,7 +652,7 @@ namespace DraleLia
 						" from tblWASRequest a, tblHistory h" +
 						" where h.idxWASActivation = " + act.getFieldByName("idWASActivation").AsInteger +
 						" and h.idxWASRequest = a.idWASRequest" +
-						" and h.active = " + ((int) E_ActiveMode.AM_WaitingForAck) +
+						" and h.active = " + (DraleLiaConstants.HIST_ACTIVE_YES) +
 						" order by a.idWASRequest"))
 				{
 					if (reqsSameInfo.readAllData(dbp))
@@ -660,17 +668,17 @@ namespace DraleLia
 							err = reqsSameInfo.deactivateHistories(dbp, ack);
 							if (err == 0)
 								if (!acts.storeCollInDB(dbp))
-									err = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+									err = DraleLiaConstants.lpwDatabaseError;
 								else
 									hist.getFieldByName("Result").AsInteger = 
-										(int) E_LPActCode.LC_004_LICENCE_DEACTIVATED;
+										DraleLiaConstants.HIST_DEACTIVATELICENCE_SUCC;
 						}
 						else
 						{
 							// No waiting history matches this machine, so it has no activation
 							// left to release.
 							log.Warn("Deactivation from that machine is not possible anymore");
-							err = (int) E_ReturnCode.CERR_030_ENTRYKEY_DEACTIVATEERR;
+							err = DraleLiaConstants.lpwDeactivationNotPossible;
 						}
 					}
 				}
@@ -678,7 +686,7 @@ namespace DraleLia
 				{
 					//Error at reading from tblInstcode/tblHistory
 					log.Error("Error at reading from tblInstcode/tblHistory");
-					err = (int) E_ReturnCode.CERR_009_DB_READ_FAILED;
+					err = DraleLiaConstants.lpwDatabaseError;
 				}
 			}
 	
@@ -701,7 +709,7 @@ namespace DraleLia
 				strSQL = strSQL + " and ((Entrykey is null) or (Entrykey = '')) ";
 			else
 				strSQL = strSQL + " and Entrykey = '" + quoteSQL(entrykey) + "' ";
-			strSQL = strSQL + " and Keytype = " + (int) E_KeyType.KT_NonSerial;
+			strSQL = strSQL + " and Keytype = " + DraleLiaConstants.KEYTYPE_CHECKLICENCE;
 			return strSQL;
 		}
 
@@ -724,10 +732,10 @@ namespace DraleLia
 			if (act.getFieldByName("Tries").AsInteger > 0)
 			{
 				act.getFieldByName("Tries").AsInteger = act.getFieldByName("Tries").AsInteger - 1;
-				if (act.State == SWBaseObject.C_STATE_SAVE)
+				if (act.State == SWBaseConstants.OS_NEW)
 				{
-					act.State = SWBaseObject.C_STATE_DELETE;
-					hist.State = SWBaseObject.C_STATE_DELETE;
+					act.State = SWBaseConstants.OS_DELETED;
+					hist.State = SWBaseConstants.OS_DELETED;
 				}
 			}
 			if (hist != null)
@@ -738,23 +746,23 @@ namespace DraleLia
 				switch (cmd)
 				{
 					case (int) E_Commandtype.CT_ActivateLicence:
-						hist.getFieldByName("Result").AsInteger = (int) E_ReturnCode.CODE_001_LPACT_LICENCE_ENTERED;
+						hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_ACTIVATION_SUCC;
 						break;
 					case (int) E_Commandtype.CT_RenewOrInfoLicence:
-						hist.getFieldByName("Result").AsInteger = (int) E_ReturnCode.CODE_001_LPACT_LICENCE_ENTERED;
+						hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_ACTIVATION_SUCC;
 						break;
 					case (int) E_Commandtype.CT_CheckLicence:
-						hist.getFieldByName("Result").AsInteger = (int) E_ReturnCode.CODE_002_LPACT_LICENCE_RENEWED;
+						hist.getFieldByName("Result").AsInteger = DraleLiaConstants.HIST_CHECKLICENCE_SUCC;
 						break;
 					case (int) E_Commandtype.CT_DeactivateLicence:
 						hist.getFieldByName("Result").AsInteger = 
-							(int) E_ReturnCode.CODE_004_LPACT_LICENCE_DEACTIVATED;
+							DraleLiaConstants.HIST_DEACTIVATELICENCE_SUCC;
 						break;
 					default:
 						log.Error("Unknown commandtype " + cmd);
 						break;
 				}
-				hist.getFieldByName("Active").AsInteger = (int) E_ActiveMode.AM_AutoClosed;
+				hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_NO;
 			}
 			return true;
 		}

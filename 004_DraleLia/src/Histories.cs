@@ -23,17 +23,17 @@ namespace DraleLia
 			// These field names must match those used with getFieldByName elsewhere, such as
 			// idxWASActivation, Try, Result and NextCheckLicence.
 			FieldDefs.Tablename = "tblHistory";
-			FieldDefs.add("idHistory", FieldType.C_INT, 4, false);
-			FieldDefs.add("idxWASRequest", FieldType.C_INT, 1, true);
-			FieldDefs.add("idxWASActivation", FieldType.C_INT, 1, true);
-			FieldDefs.add("Active", FieldType.C_INT, 1, true);
-			FieldDefs.add("Try", FieldType.C_INT, 1, true);
-			FieldDefs.add("Result", FieldType.C_INT, 1, true);
+			FieldDefs.add("idHistory", SWBaseConstants.INTEGER, 4, false);
+			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("idxWASActivation", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("Active", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("Try", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("Result", SWBaseConstants.INTEGER, 1, true);
 			FieldDefs.add("NextCheckLicence", 133, 1, true);
-			FieldDefs.add("Created", FieldType.C_DATE, 1, true);
-			FieldDefs.add("CreatedBy", FieldType.C_STRING, 1, true, 40);
-			FieldDefs.add("Modified", FieldType.C_DATE, 1, true);
-			FieldDefs.add("ModifiedBy", FieldType.C_STRING, 1, true, 40);
+			FieldDefs.add("Created", SWBaseConstants.DATE, 1, true);
+			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, 1, true, 40);
+			FieldDefs.add("Modified", SWBaseConstants.DATE, 1, true);
+			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, 1, true, 40);
 		}
 	}
 

@@ -116,14 +116,14 @@ namespace DraleLia
 			if (log.IsDebugEnabled)
 				log.Debug("Instcodes is instantiated");
 			FieldDefs.Tablename = "tblInstcode";
-			FieldDefs.add("idInstcode", FieldType.C_INT, 4, false);
-			FieldDefs.add("idxWASRequest", FieldType.C_INT, 1, true);
-			FieldDefs.add("Code", FieldType.C_INT, 1, true);
-			FieldDefs.add("Instcode", FieldType.C_STRING, 1, true, 50);
-			FieldDefs.add("Created", FieldType.C_DATE, 1, true);
-			FieldDefs.add("CreatedBy", FieldType.C_STRING, 1, true, 40);
-			FieldDefs.add("Modified", FieldType.C_DATE, 1, true);
-			FieldDefs.add("ModifiedBy", FieldType.C_STRING, 1, true, 40);
+			FieldDefs.add("idInstcode", SWBaseConstants.INTEGER, 4, false);
+			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("Code", SWBaseConstants.INTEGER, 1, true);
+			FieldDefs.add("Instcode", SWBaseConstants.VARCHAR, 1, true, 50);
+			FieldDefs.add("Created", SWBaseConstants.DATE, 1, true);
+			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, 1, true, 40);
+			FieldDefs.add("Modified", SWBaseConstants.DATE, 1, true);
+			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, 1, true, 40);
 		}
 
 		/// <summary>
@@ -145,7 +145,7 @@ namespace DraleLia
 						" from tblInstcode i, tblHistory h" +
 						" where h.idxWASActivation = " + idxWASActivation +
 						" and h.idxWASRequest = i.idxWASRequest" +
-						" and h.Active = " + ((int) E_ActiveMode.AM_WaitingForAck) +
+						" and h.Active = " + (DraleLiaConstants.HIST_ACTIVE_YES) +
 						" order by i.idxWASRequest, i.Code "))
 				{
 					// The Instcodes are sorted, so every section in the list belongs 

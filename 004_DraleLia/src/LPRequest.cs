@@ -286,7 +286,7 @@ namespace DraleLia
 			{
 				if(!de.renvonex.common.swbase.SWUtil.isTicketValid(
 						this.Ticket,
-						"TICKET_KEY_PLACEHOLDER",
+						WSWorker.sTicketKey1 + DraleLiaConstants.sTicketKey2 + WSWorker.sTicketKey3,
 						webproj.TicketValidMinutes))
 				{
 					log.Warn("Ticket in WASRequest is invalid");

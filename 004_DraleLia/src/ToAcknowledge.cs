@@ -102,7 +102,7 @@ namespace DraleLia
 			{
 				dbp.execQuery("delete from tblToAcknowledge where idToAcknowledge = " + getFieldByName("idToAcknowledge").AsInteger);
 				// The object is marked deleted only when the delete did not throw.
-				State = EObjState.OS_DELETE; 
+				State = SWBaseConstants.OS_DELETE; 
 			}
 			catch (Exception e)
 			{

@@ -21,16 +21,16 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblToAcknowledge";
 
-			FieldDefs.add("idToAcknowledge",EDataTypes.INTEGER,4,false);
-			FieldDefs.add("idxWASRequest",EDataTypes.INTEGER,1,false);
-			FieldDefs.add("idxWASActivation",EDataTypes.INTEGER,1,false);
-			FieldDefs.add("idxHistory",EDataTypes.INTEGER,1,false);
-			FieldDefs.add("AckType",EDataTypes.INTEGER,1,false);			
-			FieldDefs.add("Ticket",EDataTypes.STRING,1,true,255);
-			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
-			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("idToAcknowledge",SWBaseConstants.INTEGER,4,false);
+			FieldDefs.add("idxWASRequest",SWBaseConstants.INTEGER,1,false);
+			FieldDefs.add("idxWASActivation",SWBaseConstants.INTEGER,1,false);
+			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,1,false);
+			FieldDefs.add("AckType",SWBaseConstants.INTEGER,1,false);			
+			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,1,true,255);
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
 			 			
 		}
 		private void InitBlock()

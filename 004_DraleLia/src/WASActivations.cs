@@ -24,19 +24,19 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblWASActivation";
 
-			FieldDefs.add("idWASActivation",EDataTypes.INTEGER,4,false);
-			FieldDefs.add("Projectname",EDataTypes.STRING,1,true,50);
-			FieldDefs.add("ModuleID",EDataTypes.STRING,1,true,50);
-			FieldDefs.add("Keytype",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("Entrykey",EDataTypes.STRING,1,true,255);
-			FieldDefs.add("IsLocked",EDataTypes.BOOLEAN,1,true);
-			FieldDefs.add("Tries",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("MaxTries",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("CheckLicenceDays",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
-			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
+			FieldDefs.add("idWASActivation",SWBaseConstants.INTEGER,4,false);
+			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,1,true,50);
+			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,1,true,50);
+			FieldDefs.add("Keytype",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("Entrykey",SWBaseConstants.VARCHAR,1,true,255);
+			FieldDefs.add("IsLocked",SWBaseConstants.BOOLEAN,1,true);
+			FieldDefs.add("Tries",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("MaxTries",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("CheckLicenceDays",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
 			 			
 		}
 		private void InitBlock()

@@ -23,30 +23,30 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblWASRequest";
 
-			FieldDefs.add("idWASRequest",EDataTypes.INTEGER,4,false);
-			FieldDefs.add("Projectname",EDataTypes.STRING,1,true,50);
-			FieldDefs.add("LicenceID",EDataTypes.STRING,1,true,255);	
-			FieldDefs.add("eMail",EDataTypes.STRING,1,true,255);	
+			FieldDefs.add("idWASRequest",SWBaseConstants.INTEGER,4,false);
+			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,1,true,50);
+			FieldDefs.add("LicenceID",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("eMail",SWBaseConstants.VARCHAR,1,true,255);	
 
-			FieldDefs.add("TheKey",EDataTypes.STRING,1,true,255);
-			FieldDefs.add("FileVersion",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("FileDate",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("LPVersion",EDataTypes.STRING,1,true,50);	
-			FieldDefs.add("Customername",EDataTypes.STRING,1,true,255);	
-			FieldDefs.add("OEMname",EDataTypes.STRING,1,true,255);	
-			FieldDefs.add("RunNo",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("ModuleID",EDataTypes.STRING,1,true,50);	
-			FieldDefs.add("IPAddress",EDataTypes.STRING,1,true,50);	
-			FieldDefs.add("RequestTime",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("Ticket",EDataTypes.STRING,1,true,255);	
-			FieldDefs.add("Requesttype",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("Result",EDataTypes.INTEGER,1,true);
-			FieldDefs.add("Hostname",EDataTypes.STRING,1,true,255);	
-			FieldDefs.add("Created",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("CreatedBy",EDataTypes.STRING,1,true,40);
-			FieldDefs.add("Modified",EDataTypes.DATETIME,1,true);
-			FieldDefs.add("ModifiedBy",EDataTypes.STRING,1,true,40);
-			FieldDefs.add("idxHistory",EDataTypes.INTEGER,32,false);
+			FieldDefs.add("TheKey",SWBaseConstants.VARCHAR,1,true,255);
+			FieldDefs.add("FileVersion",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("FileDate",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("LPVersion",SWBaseConstants.VARCHAR,1,true,50);	
+			FieldDefs.add("Customername",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("OEMname",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("RunNo",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,1,true,50);	
+			FieldDefs.add("IPAddress",SWBaseConstants.VARCHAR,1,true,50);	
+			FieldDefs.add("RequestTime",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("Requesttype",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("Result",SWBaseConstants.INTEGER,1,true);
+			FieldDefs.add("Hostname",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,32,false);
 					 
 		}
 		private void InitBlock()
@@ -93,11 +93,11 @@ namespace DraleLia
 					+ ((WASRequest)this[i]).getFieldByName("idWASRequest").AsInteger))
 				{
 					foreach(History hist in hists)
-						if(hist.getFieldByName("Active").AsInteger == Activestates.ACTIVE.Value)
+						if(hist.getFieldByName("Active").AsInteger == DraleLiaConstants.HIST_ACTIVE_YES)
 						{
 							if (ack.getFieldByName("idxHistory").AsInteger == 0)
 								ack.getFieldByName("idxHistory").AsInteger = hist.getFieldByName("idHistory").AsInteger;
-							hist.getFieldByName("Active").AsInteger = Activestates.NOT_ACTIVE.Value;
+							hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_NO;
 							// The whole collection is stored after each change. On failure, break
 							// leaves only the inner loop, so the next request is still processed
 							// while 3008 stays the result.

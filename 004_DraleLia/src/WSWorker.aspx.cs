@@ -246,7 +246,7 @@ namespace DraleLia
 		                    // storeAll runs for every request type, the unknown one included, and
 		                    // gets the result so the outcome is recorded. iAck goes back to the
 		                    // client for a later Acknowledge call.
-		                    int iStoreErr = dw.storeAll(retVal.Returncode, req.Requesttype, out iAck);
+		                    int iStoreErr = dw.storeAll(retVal.Returncode, req.Requesttype, ref iAck);
 		                    if (iStoreErr != DraleLiaConstants.lpwNoError)
 		                        log.Error("Storing failed!");
 		                    retVal.Ack = iAck;
@@ -354,13 +354,13 @@ namespace DraleLia
 						// ALG only runs after the entry check passed. Its error code and message
 						// are returned unchanged on failure.
 						int iErr = wrkw.execALG(proj.GeneratorPath, proj.GeneratorApp, proj.GeneratorConfig,
-						                              module, regname, instcode, usedCopyProtection, out algOutput, out errStr);
+						                              module, regname, instcode, usedCopyProtection, ref algOutput, ref errStr);
 
 						if (iErr == DraleLiaConstants.lpwNoError)
 						{
 							// store in output object
 							string keys12 = "";
-                            retVal.Returncode = algOutput.returnAndProtocollAnswerKeys(dbp, dw, out keys12);
+                            retVal.Returncode = algOutput.returnAndProtocollAnswerKeys(dbp, dw, ref keys12);
 							retVal.Keys = keys12;
 							log.Debug("returnAndProtocollAnswerKeys returns " + Convert.ToString(retVal.Returncode));
 
@@ -442,8 +442,8 @@ namespace DraleLia
 			string keys = "";
 			string errmsg = "";
 			retVal.Returncode = dw.processCheckLicence(project, entrykey, product, regname, 
-			                                           usedCopyProtection, instcode, proj, out keys,
-			                                           out errmsg);
+			                                           usedCopyProtection, instcode, proj, ref keys,
+			                                           ref errmsg);
 			retVal.Keys = keys;
 			retVal.Errormessage = errmsg;
 			

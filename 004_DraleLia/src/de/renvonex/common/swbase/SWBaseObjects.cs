@@ -379,7 +379,7 @@ namespace de.renvonex.common.swbase
 					SWBaseObject objectx = (SWBaseObject)this[i];
 					// Objects marked deleted but not yet removed stay in the list, so Count can be
 					// larger than RealSize.
-					if (objectx.State != SJConf.OBJECT_DELETED && objectx.State != SJConf.OBJECT_REALDELETED)
+					if (objectx.State != SWBaseConstants.OS_DELETE && objectx.State != SWBaseConstants.OS_DELETED)
 					{
 						returnint++;
 					}
@@ -482,7 +482,7 @@ namespace de.renvonex.common.swbase
 			SWBaseObject returnobj = null;
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (((SWBaseObject) this[i]).State != SJConf.OBJECT_DELETED && ((SWBaseObject) this[i]).State != SJConf.OBJECT_REALDELETED && ((SWBaseObject) this[i]).Fields.ID.Equals(sID))
+				if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED && ((SWBaseObject) this[i]).Fields.ID.Equals(sID))
 				{
 					returnobj = (SWBaseObject) this[i];
 					break;
@@ -538,7 +538,7 @@ namespace de.renvonex.common.swbase
 			SWBaseObject returnobj = null;
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (((SWBaseObject) this[i]).State != SJConf.OBJECT_DELETED && ((SWBaseObject) this[i]).State != SJConf.OBJECT_REALDELETED && ((SWBaseObject) this[i]).getFieldByName(sField).AsString.Equals(sVal))
+				if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED && ((SWBaseObject) this[i]).getFieldByName(sField).AsString.Equals(sVal))
 				{
 					returnobj = (SWBaseObject) this[i];
 					break;
@@ -566,7 +566,7 @@ namespace de.renvonex.common.swbase
 			SWBaseObject returnobj = null;
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (((SWBaseObject) this[i]).State != SJConf.OBJECT_DELETED && ((SWBaseObject) this[i]).State != SJConf.OBJECT_REALDELETED && ((SWBaseObject) this[i]).Index == idx)
+				if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED && ((SWBaseObject) this[i]).Index == idx)
 				{
 					returnobj = (SWBaseObject) this[i];
 					break;
@@ -596,7 +596,7 @@ namespace de.renvonex.common.swbase
 			// try to get the next bigger object
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (((SWBaseObject) this[i]).State != SJConf.OBJECT_DELETED && ((SWBaseObject) this[i]).State != SJConf.OBJECT_REALDELETED && ((SWBaseObject) this[i]).Index > idx)
+				if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED && ((SWBaseObject) this[i]).Index > idx)
 				{
 					returnobj = (SWBaseObject) this[i];
 					break;
@@ -690,7 +690,7 @@ namespace de.renvonex.common.swbase
 				{
 					// The result is true only when obj is in the list and marked deleted. It is
 					// false when obj is absent or not deleted.
-					if (((SWBaseObject) this[i]).State == SJConf.OBJECT_DELETED || ((SWBaseObject) this[i]).State == SJConf.OBJECT_REALDELETED)
+					if (((SWBaseObject) this[i]).State == SWBaseConstants.OS_DELETE || ((SWBaseObject) this[i]).State == SWBaseConstants.OS_DELETED)
 					{
 						returnbool = true;
 					}
@@ -715,7 +715,7 @@ namespace de.renvonex.common.swbase
 				switch (obj.State)
 				{
 					
-					case SJConf.OBJECT_NEW: 
+					case SWBaseConstants.OS_NEW: 
 						if (log.IsDebugEnabled)
 						{
 							log.Debug("Object to delete is new...");
@@ -729,8 +729,8 @@ namespace de.renvonex.common.swbase
 					// The object is only marked deleted here. The database row goes in the
 					// storeCollInDB call below, and the object leaves the list only if storing
 					// moved its state to OBJECT_REALDELETED.
-					case SJConf.OBJECT_UNCHANGED: 
-						obj.State = SJConf.OBJECT_DELETED;
+					case SWBaseConstants.OS_NORM: 
+						obj.State = SWBaseConstants.OS_DELETE;
 						// storeCollInDB also calls removeDeleted, which can shift positions in the
 						// list before RemoveAt(obj.Index) runs, so Index must still match the list
 						// position at that point.
@@ -739,7 +739,7 @@ namespace de.renvonex.common.swbase
 							log.Error("Saving data after deletion failed.");
 							returnbool = false;
 						}
-						else if (obj.State == SJConf.OBJECT_REALDELETED)
+						else if (obj.State == SWBaseConstants.OS_DELETED)
 						{
 							if (log.IsDebugEnabled)
 							{
@@ -749,11 +749,11 @@ namespace de.renvonex.common.swbase
 						}
 						break;
 					
-					case SJConf.OBJECT_DELETED: 
+					case SWBaseConstants.OS_DELETE: 
 						log.Info("Object already deleted...");
 						break;
 
-					case SJConf.OBJECT_REALDELETED: 
+					case SWBaseConstants.OS_DELETED: 
 						log.Info("Object already deleted...");
 						break;
 				}
@@ -780,7 +780,7 @@ namespace de.renvonex.common.swbase
 			// position i.
 			while (i < this.Count)
 			{
-				if (((SWBaseObject) this[i]).State == SJConf.OBJECT_REALDELETED)
+				if (((SWBaseObject) this[i]).State == SWBaseConstants.OS_DELETED)
 				{
 					this.RemoveAt(i);
 				}
@@ -1045,9 +1045,9 @@ namespace de.renvonex.common.swbase
 			{
 				// Objects already marked deleted keep their state, so they are not stored again as
 				// inserts.
-				if (((SWBaseObject) this[i]).State != SJConf.OBJECT_DELETED && ((SWBaseObject) this[i]).State != SJConf.OBJECT_REALDELETED)
+				if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED)
 				{
-					((SWBaseObject) this[i]).State = SJConf.OBJECT_NEW;
+					((SWBaseObject) this[i]).State = SWBaseConstants.OS_NEW;
 				}
 			}
 		}
@@ -1064,12 +1064,12 @@ namespace de.renvonex.common.swbase
 					
 					// New objects have no database row, so they go straight to OBJECT_REALDELETED.
 					// All others become OBJECT_DELETED so that storeCollInDB deletes their rows.
-					case SJConf.OBJECT_NEW:  case SJConf.OBJECT_REALDELETED: 
-						((SWBaseObject) this[i]).State = SJConf.OBJECT_REALDELETED;
+					case SWBaseConstants.OS_NEW:  case SWBaseConstants.OS_DELETED: 
+						((SWBaseObject) this[i]).State = SWBaseConstants.OS_DELETED;
 						break;
 					
 					default: 
-						((SWBaseObject) this[i]).State = SJConf.OBJECT_DELETED;
+						((SWBaseObject) this[i]).State = SWBaseConstants.OS_DELETE;
 						break;
 					
 				}

@@ -1,0 +1,22 @@
+#!/usr/bin/env bash
+# Installs what is missing, builds every part and runs all tests under Mono.
+set -euo pipefail
+cd "$(dirname "$0")"
+
+need=()
+for p in mono:mono-complete; do
+  command -v "${p%%:*}" >/dev/null || need+=("${p#*:}")
+done
+if [ ${#need[@]} -gt 0 ]; then
+  SUDO=""; [ "$(id -u)" = 0 ] || SUDO="sudo"
+  $SUDO apt-get update
+  DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y "${need[@]}"
+fi
+
+dotnet build 004_DraleLia/DraleLia.csproj
+dotnet build tests/DraleLia.Tests/DraleLia.Tests.csproj
+dotnet build tests/Lib.Tests/Lib.Tests.vbproj
+
+runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+export MONO_IOMAP=all
+mono "$runner" tests/DraleLia.Tests/bin/Debug/net48/DraleLia.Tests.dll tests/Lib.Tests/bin/Debug/net48/Lib.Tests.dll
