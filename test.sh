@@ -17,6 +17,10 @@ dotnet build 004_DraleLia/DraleLia.csproj
 dotnet build tests/DraleLia.Tests/DraleLia.Tests.csproj
 dotnet build tests/Lib.Tests/Lib.Tests.vbproj
 
+export SQL_DB=run/test.db
+scripts/start-sql.sh --fresh
+trap 'kill "$(cat run/sql.pid)" 2>/dev/null || true' EXIT
+
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 export MONO_IOMAP=all
 mono "$runner" tests/DraleLia.Tests/bin/Debug/net48/DraleLia.Tests.dll tests/Lib.Tests/bin/Debug/net48/Lib.Tests.dll
