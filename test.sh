@@ -4,7 +4,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 
 need=()
-for p in mono:mono-complete; do
+for p in mono:mono-complete fastcgi-mono-server4:mono-fastcgi-server4 nginx:nginx-light curl:curl; do
   command -v "${p%%:*}" >/dev/null || need+=("${p#*:}")
 done
 if [ ${#need[@]} -gt 0 ]; then
@@ -19,7 +19,8 @@ dotnet build tests/Lib.Tests/Lib.Tests.vbproj
 
 export SQL_DB=run/test.db
 scripts/start-sql.sh --fresh
-trap 'kill "$(cat run/sql.pid)" 2>/dev/null || true' EXIT
+trap scripts/stop.sh EXIT
+scripts/start-web.sh
 
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 export MONO_IOMAP=all

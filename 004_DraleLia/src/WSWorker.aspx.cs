@@ -238,6 +238,7 @@ namespace DraleLia
 		                        default:
 		                            log.Error("No valid Requesttype '" + req.Requesttype + "'");
 		                            retVal.Returncode = DraleLiaConstants.lpwUnknownRequesttype;
+		                            dw.onlyStoreRequest = true;
 		                            break;
 		                    }
 

@@ -21,10 +21,16 @@ namespace de.renvonex.common.swbase
 			return value == null ? defaultValue : value;
 		}
 
-		/// <summary>The path with exactly one trailing separator ("" stays "").</summary>
+		/// <summary>
+		/// The full path with exactly one trailing separator ("" stays ""), so that it stays valid for
+		/// a program started in another working folder.
+		/// </summary>
 		public static string fitPath(string path)
 		{
-			if (string.IsNullOrEmpty(path) || path.EndsWith("/") || path.EndsWith("\\"))
+			if (string.IsNullOrEmpty(path))
+				return path;
+			path = Path.GetFullPath(path);
+			if (path.EndsWith("/") || path.EndsWith("\\"))
 				return path;
 			return path + Path.DirectorySeparatorChar;
 		}
