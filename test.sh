@@ -16,6 +16,7 @@ fi
 dotnet build 004_DraleLia/DraleLia.csproj
 dotnet build tests/DraleLia.Tests/DraleLia.Tests.csproj
 dotnet build tests/Lib.Tests/Lib.Tests.vbproj
+dotnet build tests/Web.Tests/Web.Tests.vbproj
 
 export SQL_DB=run/test.db
 scripts/start-sql.sh --fresh
@@ -24,4 +25,5 @@ scripts/start-web.sh
 
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 export MONO_IOMAP=all
-mono "$runner" tests/DraleLia.Tests/bin/Debug/net48/DraleLia.Tests.dll tests/Lib.Tests/bin/Debug/net48/Lib.Tests.dll
+mono "$runner" tests/DraleLia.Tests/bin/Debug/net48/DraleLia.Tests.dll tests/Lib.Tests/bin/Debug/net48/Lib.Tests.dll \
+  tests/Web.Tests/bin/Debug/net48/Web.Tests.dll

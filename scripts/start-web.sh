@@ -15,9 +15,11 @@ mkdir -p "$run"
 if (echo >"/dev/tcp/127.0.0.1/$fcgi") 2>/dev/null; then echo "port $fcgi is in use" >&2; exit 1; fi
 dotnet build -nologo -v q 004_DraleLia/DraleLia.csproj
 dotnet build -nologo -v q stubs/AutoLicGenerator/AutoLicGenerator.csproj
-[ -f 004_DraleLia/src/App.vbproj ] && grep -q TargetFramework 004_DraleLia/src/App.vbproj && dotnet build -nologo -v q 004_DraleLia/src/App.vbproj
-(cd "$root" && MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:. /socket=tcp:127.0.0.1:"$fcgi" \
-  >"$run/fastcgi.log" 2>&1 & echo $! >"$run/fastcgi.pid")
+dotnet build -nologo -v q 004_DraleLia/src/App.vbproj
+cd "$root"
+MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:. /socket=tcp:127.0.0.1:"$fcgi" >"$run/fastcgi.log" 2>&1 &
+echo $! >"$run/fastcgi.pid"
+cd "$OLDPWD"
 sed -e "s|@PORT@|$port|; s|@FCGI_PORT@|$fcgi|; s|@ROOT@|$root|; s|@RUN@|$run|g" scripts/nginx.conf >"$run/nginx.conf"
 nginx -c "$run/nginx.conf" -e "$run/nginx-error.log"
 for _ in $(seq 1 150); do

@@ -39,7 +39,7 @@ Partial Public Class Text_Neuanmeldung
     '''Automatisch generiert.
     '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
     '''</remarks>
-    Protected WithEvents Header1 As Global.Header
+    Protected WithEvents Header1 As Global.DraleLia.Header1
     
     '''<summary>
     '''Menu1 Steuerelement.
@@ -48,7 +48,7 @@ Partial Public Class Text_Neuanmeldung
     '''Automatisch generiert.
     '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
     '''</remarks>
-    Protected WithEvents Menu1 As Global.Menu1
+    Protected WithEvents Menu1 As Global.DraleLia.Menu1
     
     '''<summary>
     '''RadioButtonList1 Steuerelement.
@@ -84,6 +84,6 @@ Partial Public Class Text_Neuanmeldung
     '''Automatisch generiert.
     '''Zum Ändern Deklaration von der 'Designer.vb'-Datei in die 'Code-Behind'-Datei verschieben.
     '''</remarks>
-    Protected WithEvents Footer1 As Global.Footer
+    Protected WithEvents Footer1 As Global.DraleLia.Footer
 End Class
 End Namespace

@@ -44,7 +44,8 @@ public static class Translator
                 end += sql[end] == '\'' ? 2 : 1;
             yield return (sql.Substring(start, i + 1 - start), false);   // up to and with the opening quote
             yield return (sql.Substring(i + 1, Math.Max(0, Math.Min(end, sql.Length) - i - 1)), true);
-            start = i = Math.Min(end, sql.Length);
+            start = Math.Min(end, sql.Length);   // the closing quote opens the next piece
+            i = start + 1;
         }
         if (start < sql.Length) yield return (sql.Substring(start), false);
     }

@@ -160,3 +160,16 @@ CREATE TABLE web_report (
     Dokumentnr int NULL
 )
 GO
+-- listed queries of DiverseAbfragen.aspx
+CREATE TABLE web_abfragen (
+    id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Bezeichnung nvarchar(100) NULL,
+    Abfrage nvarchar(max) NULL
+)
+GO
+-- texts of Text_Neuanmeldung.aspx, one per choice
+CREATE TABLE web_text (
+    Auswahl nvarchar(50) NOT NULL PRIMARY KEY,
+    Inhalt nvarchar(max) NULL
+)
+GO
