@@ -50,6 +50,8 @@ Namespace FastReport.Design
                                        _report.ReportResourceString = _layout.Text
                                        If _report.FileName <> "" Then _report.Save(_report.FileName)
                                    End Sub
+            KeyPreview = True
+            AddHandler KeyDown, Sub(sender, e) If e.KeyCode = Keys.Escape Then Close()
             Controls.Add(_layout)
             Controls.Add(parameters)
             Controls.Add(save)

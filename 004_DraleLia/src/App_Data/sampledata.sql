@@ -8,3 +8,7 @@ INSERT INTO web_report (Bezeichnung, Parent, Folder) VALUES (N'Lizenzen', NULL, 
 INSERT INTO web_report (Bezeichnung, Parent, Folder, SQL, SQLType, Reportdatei, Dokumentnr) VALUES (N'Aktivierungen', 1, 0, N'tblWASActivation', N'', N'Aktivierungen.frx', -1);
 INSERT INTO web_report (Bezeichnung, Parent, Folder, SQL, SQLType, Reportdatei, Dokumentnr) VALUES (N'Anfragen', 1, 0, N'SELECT Projectname, TheKey, Result FROM tblWASRequest', N'SQL', N'Anfragen.frx', -1);
 INSERT INTO web_report (Bezeichnung, Parent, Folder) VALUES (N'Archiv', 1, 1);
+GO
+-- the stored procedure of the desktop report "Optionen"; the SQL Server stand-in runs a procedure as the view of its name
+CREATE VIEW spOptionen AS SELECT optionnr, Inhalt FROM optionen
+GO
