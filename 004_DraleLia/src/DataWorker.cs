@@ -81,7 +81,7 @@ namespace DraleLia
 				ack  = new ToAcknowledge();
 				ack.initObject(acks);
 				acks.Add(ack);
-				// Starts as AT_None; later steps set a real type, and only then does storeAll
+				// Starts as ACK_NONE; later steps set a real type, and only then does storeAll
 				// write the acknowledgement.
 				ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_NONE;
 				ack.getFieldByName("idxWASRequest").AsInteger = req.getFieldByName("idWASRequest").AsInteger;
@@ -339,7 +339,7 @@ namespace DraleLia
 			hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
 			hist.getFieldByName("Result").AsInteger = res;
 			hist.getFieldByName("Active").AsInteger = DraleLiaConstants.HIST_ACTIVE_YES;
-			// Both a re-activation and a new activation become AT_NewActivationErr; any other type
+			// Both a re-activation and a new activation become ACK_STANDARD_REACTIVATION; any other type
 			// is left unchanged and logged.
 			if (ack.getFieldByName("AckType").AsInteger == DraleLiaConstants.ACK_STANDARD)
 				ack.getFieldByName("AckType").AsInteger = DraleLiaConstants.ACK_STANDARD_REACTIVATION;
@@ -425,8 +425,8 @@ namespace DraleLia
 				{
 					log.Error("Error at reading from tblWASActivation");
 					iret = DraleLiaConstants.lpwDatabaseError;
-					// CERR_009 is set before the throw, so the catch block keeps it instead of
-					// replacing it with CERR_998.
+					// lpwDatabaseError is set before the throw, so the catch block keeps it instead of
+					// replacing it with lpwUnhandledError.
 					throw (new Exception("Error at reading from tblWASActivation"));
 				}
 
@@ -589,7 +589,7 @@ namespace DraleLia
 			catch (Exception e)
 			{
 				log.Error("processCheckLicence failed.", e);
-				// An exception keeps any error code already set and reports CERR_998 only if none
+				// An exception keeps any error code already set and reports lpwUnhandledError only if none
 				// was set.
 				if (iret == DraleLiaConstants.lpwNoError)
 					iret = DraleLiaConstants.lpwUnhandledError;
@@ -727,8 +727,8 @@ namespace DraleLia
 		/// </summary>
 		public bool invalidateTry(int cmd)
 		{
-			// Gives back one try, never going below 0. An activation in state C_STATE_SAVE is
-			// switched, together with its history, to C_STATE_DELETE.
+			// Gives back one try, never going below 0. An activation still new (OS_NEW) is
+			// switched, together with its history, to OS_DELETED, so neither is stored.
 			if (act.getFieldByName("Tries").AsInteger > 0)
 			{
 				act.getFieldByName("Tries").AsInteger = act.getFieldByName("Tries").AsInteger - 1;
@@ -742,7 +742,7 @@ namespace DraleLia
 			{
 				hist.getFieldByName("Try").AsInteger = act.getFieldByName("Tries").AsInteger;
 				// An unknown command is logged and leaves Result unchanged; Active is always set
-				// to AM_AutoClosed.
+				// to HIST_ACTIVE_NO.
 				switch (cmd)
 				{
 					case (int) E_Commandtype.CT_ActivateLicence:

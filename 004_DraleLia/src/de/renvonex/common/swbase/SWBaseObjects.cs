@@ -728,7 +728,7 @@ namespace de.renvonex.common.swbase
 					
 					// The object is only marked deleted here. The database row goes in the
 					// storeCollInDB call below, and the object leaves the list only if storing
-					// moved its state to OBJECT_REALDELETED.
+					// moved its state to OS_DELETED.
 					case SWBaseConstants.OS_NORM: 
 						obj.State = SWBaseConstants.OS_DELETE;
 						// storeCollInDB also calls removeDeleted, which can shift positions in the
@@ -1062,8 +1062,8 @@ namespace de.renvonex.common.swbase
 				switch (((SWBaseObject) this[i]).State)
 				{
 					
-					// New objects have no database row, so they go straight to OBJECT_REALDELETED.
-					// All others become OBJECT_DELETED so that storeCollInDB deletes their rows.
+					// New objects have no database row, so they go straight to OS_DELETED.
+					// All others become OS_DELETE so that storeCollInDB deletes their rows.
 					case SWBaseConstants.OS_NEW:  case SWBaseConstants.OS_DELETED: 
 						((SWBaseObject) this[i]).State = SWBaseConstants.OS_DELETED;
 						break;
