@@ -210,7 +210,7 @@ public sealed class TdsSession
             switch (request)
             {
                 case 5: // begin
-                    Run("BEGIN");
+                    Run("BEGIN IMMEDIATE");   // takes the write lock now, waiting while another session holds it
                     inTransaction = true;
                     transactionId++;
                     w.EnvChange(8, Prefixed(BitConverter.GetBytes(transactionId)), new byte[] { 0 });
