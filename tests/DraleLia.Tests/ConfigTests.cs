@@ -25,7 +25,7 @@ namespace DraleLia.Tests
         [Fact]
         public void ProjectsDefaultsBadNumbersPconfigAndDuplicates()
         {
-            string main = write("licprotectorws.config", "<Config>"
+            string main = write("projects.config", "<Config>"
                 + "<Project><ProjectID>P1</ProjectID><NoOfAllowedKeyOccur>abc</NoOfAllowedKeyOccur>"
                 + "<InstCodeType1>2</InstCodeType1><InstCodeType2>x</InstCodeType2><InstCodeType4>4</InstCodeType4></Project>"
                 + "<Project><ProjectID>P2</ProjectID><CheckEntries>yes</CheckEntries><EntryRequired>yes</EntryRequired>"
