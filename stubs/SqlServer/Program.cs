@@ -61,7 +61,7 @@ public static class Program
         }
     }
 
-    private static void Exec(SqliteConnection conn, string sql)
+    public static void Exec(SqliteConnection conn, string sql)
     {
         using var cmd = conn.CreateCommand();
         cmd.CommandText = sql;

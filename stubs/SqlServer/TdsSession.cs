@@ -72,7 +72,7 @@ public sealed class TdsSession
             if (!ReadExactly(header)) return (0, null);
             type = header[0];
             // a pooled connection taken again is reset: what its last user left open is rolled back
-            if ((header[1] & 0x08) != 0 && inTransaction) { Run("ROLLBACK"); inTransaction = false; }
+            if ((header[1] & 0x08) != 0 && inTransaction) { Program.Exec(db, "ROLLBACK"); inTransaction = false; }
             int len = (header[2] << 8) | header[3];
             var data = new byte[len - 8];
             if (!ReadExactly(data)) return (0, null);
@@ -210,18 +210,18 @@ public sealed class TdsSession
             switch (request)
             {
                 case 5: // begin
-                    Run("BEGIN IMMEDIATE");   // takes the write lock now, waiting while another session holds it
+                    Program.Exec(db, "BEGIN IMMEDIATE");   // takes the write lock now, waiting while another session holds it
                     inTransaction = true;
                     transactionId++;
                     w.EnvChange(8, Prefixed(BitConverter.GetBytes(transactionId)), new byte[] { 0 });
                     break;
                 case 7: // commit
-                    Run("COMMIT");
+                    Program.Exec(db, "COMMIT");
                     inTransaction = false;
                     w.EnvChange(9, new byte[] { 0 }, Prefixed(id));
                     break;
                 case 8: // rollback
-                    Run("ROLLBACK");
+                    Program.Exec(db, "ROLLBACK");
                     inTransaction = false;
                     w.EnvChange(10, new byte[] { 0 }, Prefixed(id));
                     break;
@@ -236,13 +236,6 @@ public sealed class TdsSession
             w.Raw(Done(DoneError, 0));
         }
         Send(w.ToArray());
-    }
-
-    private void Run(string sql)
-    {
-        using var cmd = db.CreateCommand();
-        cmd.CommandText = sql;
-        cmd.ExecuteNonQuery();
     }
 
     /// <summary>Runs each statement of the batch; one result or count per statement.</summary>

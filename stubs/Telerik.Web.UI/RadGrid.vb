@@ -160,7 +160,6 @@ Namespace Telerik.Web.UI
                 CurrentPageIndex = 0
                 RaiseEvent SortCommand(Me, New GridSortCommandEventArgs With {.SortExpression = parts(1), .Ascending = SortAscending})
             End If
-            If Not _bound Then Rebind()
         End Sub
 
         Protected Overrides Sub OnPreRender(e As EventArgs)

@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Net;
-using System.Security;
 using System.Text;
 using System.Xml.Linq;
 

@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using System.Xml.Linq;
 using de.renvonex.common.swbase;
 using DraleLia;
@@ -27,7 +26,6 @@ namespace DraleLia.Tests
         }
 
         private int Int(string sql) => dbp.getInt(sql, "v", -99);
-        private string Q(string s) => s.Replace("'", "''");
 
         [Fact]
         public void ActivateModuleGivesKeysUntilTheTriesAreUsedUp()
