@@ -19,6 +19,7 @@ Namespace FastReport.Web
 
         Private _report As New Report
         Private _started As Boolean
+        Private _posted As Boolean
 
         Public Event StartReport As EventHandler
         Public Event SaveDesignedReport As SaveDesignedReportEventHandler
@@ -63,13 +64,16 @@ Namespace FastReport.Web
 
         Protected Overrides Sub OnLoad(e As EventArgs)
             MyBase.OnLoad(e)
-            If Page.IsPostBack AndAlso _report.FileName = "" AndAlso ReportFile <> "" Then DataBind()
+            If Page.IsPostBack AndAlso Not _posted AndAlso _report.FileName = "" AndAlso ReportFile <> "" Then DataBind()
             If DesignReport Then Page.RegisterRequiresPostBack(Me)
         End Sub
 
         Public Function LoadPostData(postDataKey As String, postCollection As Specialized.NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
             Dim layout As String = postCollection(UniqueID & "$layout")
-            If layout IsNot Nothing Then _report.ReportResourceString = layout
+            If layout IsNot Nothing Then
+                _report.ReportResourceString = layout
+                _posted = True
+            End If
             Return False
         End Function
 

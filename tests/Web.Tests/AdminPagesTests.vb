@@ -63,6 +63,7 @@ Public Class AdminPagesTests
         Dim id As String = Browser.Scalar("SELECT id FROM web_report WHERE Reportdatei = '" & file & "'").ToString()
         Dim archive As String = Browser.Scalar("SELECT id FROM web_report WHERE Bezeichnung = 'Archiv'").ToString()
         Dim saved As String = Path.Combine(WebRoot, "Reporting", file)
+        IO.File.WriteAllText(saved, "<Report Name=""Alt""/>")
         Try
             Dim b = New Browser().Get("Administration/ReportDesigner.aspx")
             Assert.Contains(">Lizenzen</option>", b.Html)
@@ -85,10 +86,12 @@ Public Class AdminPagesTests
             Assert.Contains("Spruch = Wer rastet, der rostet.", b.Html)
             Assert.Contains("data-source=""Daten""", b.Html)
             Assert.Contains("<td>Parcours Nord</td>", b.Html)
+            Assert.Contains("&lt;Report Name=&quot;Alt&quot;/&gt;", b.Html)
 
             b.PostBack("WebReport1$layout", "<Report Name=""Test""/>", "__EVENTTARGET", "WebReport1", "__EVENTARGUMENT", "save")
             Assert.Equal(200, b.Status)
             Assert.Equal("<Report Name=""Test""/>", IO.File.ReadAllText(saved))
+            Assert.Contains("&lt;Report Name=&quot;Test&quot;/&gt;", b.Html)
         Finally
             Browser.Exec("DELETE FROM web_report WHERE Reportdatei = '" & file & "'")
             If IO.File.Exists(saved) Then IO.File.Delete(saved)
