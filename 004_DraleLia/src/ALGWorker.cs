@@ -111,9 +111,9 @@ namespace DraleLia
 				string processname = SWUtil.fitPath(algpath) + algapp;
 				string config = SWUtil.fitPath(algpath) + algconfig;
 				// The -xk target is the file deleted above, so the existence check below only
-				// passes for output written by this run.
-				string parm = "-o " + orderfile + " -c " + config + " -xml yes -xk "
-					+ algoutput
+				// passes for output written by this run. The paths are quoted, as they may hold spaces.
+				string parm = "-o \"" + orderfile + "\" -c \"" + config + "\" -xml yes -xk \""
+					+ algoutput + "\""
 					+ " -tck " + SWUtil.scrambleTimestamp(DateTime.Now, "<TIMESTAMP_SCRAMBLE_KEY>", 5);
                 if (log.IsDebugEnabled) log.Debug("starting process '" + processname + " " + parm + "'...");
 				ProcessStartInfo psi = new ProcessStartInfo(processname, parm);

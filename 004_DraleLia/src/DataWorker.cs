@@ -236,7 +236,8 @@ namespace DraleLia
 				else
 				{
 					log.Debug("COMMIT");
-					dbp.commit();
+					if (!dbp.commit())
+						iret = 3008;
 				}
 			}
 			catch (Exception e)

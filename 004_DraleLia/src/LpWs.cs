@@ -81,7 +81,11 @@ namespace DraleLia
 
 			log.Debug("Refresh called from "
 				+ Context.Request.UserHostAddress.ToString() + "...");
-			iRetval = ((WSWorker)Application["wsworker"]).Refresh();
+			// only a caller with a valid request ticket may reload the configuration
+			if (SWUtil.isTicketValid(ticket, WSWorker.sTicketKey1 + DraleLiaConstants.sTicketKey2 + WSWorker.sTicketKey3, 24 * 60))
+				iRetval = ((WSWorker)Application["wsworker"]).Refresh();
+			else
+				iRetval = DraleLiaConstants.lpwSecurityError;
 			
 			log.Debug("Refresh returns with code "
 				+ System.Convert.ToString(iRetval));

@@ -123,7 +123,7 @@ namespace DraleLia
 			for(int i = this.Count - 1; i >= 0 ; i--)
 			{
 				bool bMtch = ((WASRequest)this[i]).matches(act, alCheckInstCodeTypes, iMinIdenticalInstcodes, ignoreLocalInstCodes);
-				// With notContained false only the matches stay; with true only the non-matches
+				// With notContained true only the matches stay; with false only the non-matches
 				// stay. Always returns true.
 				if(bMtch != notContained)
 					this.RemoveAt(i);

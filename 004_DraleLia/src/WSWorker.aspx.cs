@@ -139,9 +139,9 @@ namespace DraleLia
                     bRet = false;
                 }
 
-                // and finally delete all ToAcknowledge entries
+                // and finally delete the ToAcknowledge entries selected above
                 if (bRet)
-                    if (dbp.execQuery("delete from tblToAcknowledge"))
+                    if (dbp.execQuery("delete from tblToAcknowledge" + (idxAct > 0 ? " where idxWASRequest = " + Convert.ToString(idxAct) : "")))
                         log.Info("Cleared tblToAcknowledge successfully.");
                     else
                     {

@@ -383,10 +383,11 @@ namespace DraleLia
 
                 if (ret == 0)
                     ret = checkData();
-                // Runs only when both values are non-empty, so the Substring below always has at
+                // Runs only when the checks passed and both values are non-empty, so that a check's
+                // error stays the result and the Substring below always has at
                 // least one character. GeneratorConfig keeps its default unless set to empty, so
                 // in practice GeneratorPath decides whether modules are read.
-                if (GeneratorPath != "" && GeneratorConfig != "")
+                if (ret == 0 && GeneratorPath != "" && GeneratorConfig != "")
                 {
                     // Joins with exactly one separator. For example, "C:\gen" becomes
                     // "C:\gen/config-autogenerator.xml", and "C:\gen\" becomes
@@ -614,8 +615,8 @@ namespace DraleLia
                     for (int i = 0; i < n.Count; i++)
                     {
                         XmlNode proj = n.Item(i).SelectSingleNode("ProjectID");
-                        // Projects with an empty ProjectID are skipped without a log entry.
-                        if (proj.InnerText.Length > 0)
+                        // Projects with a missing or empty ProjectID are skipped without a log entry.
+                        if (proj != null && proj.InnerText.Length > 0)
                             if (!existsProject(proj.InnerText))
                             {
                                 WebProject p = new WebProject();

@@ -34,8 +34,9 @@ namespace DraleLia
             message.Priority = MailPriority.Normal;
             // The parameterless SmtpClient takes host, port and credentials from the mailSettings
             // section of the application configuration, so nothing is set here.
-            SmtpClient client = new SmtpClient();
-            client.Send(message);
+            using (SmtpClient client = new SmtpClient())
+            using (message)
+                client.Send(message);
         }
 
         public static void Send()

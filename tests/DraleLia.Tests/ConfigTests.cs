@@ -115,6 +115,16 @@ namespace DraleLia.Tests
             Assert.Equal(3017, keys.readFromXML(write("empty.xml", "<Keys/>")));
             Assert.Empty(keys);
             Assert.Equal(3002, keys.readFromXML(Path.Combine(dir, "nothing.xml")));
+
+            // the generator run from a folder whose path holds a space
+            string gen = Path.Combine(dir, "gen dir"), built = Path.Combine(AppDomain.CurrentDomain.BaseDirectory,
+                "..", "..", "..", "..", "..", "004_DraleLia", "src", "App_Data", "gen");
+            Directory.CreateDirectory(gen);
+            foreach (string f in new[] { "AutoLicGenerator.exe", "config-autogenerator.xml" })
+                File.Copy(Path.Combine(built, f), Path.Combine(gen, f));
+            string error = "";
+            Assert.Equal(0, new ALGWorker().execALG(gen, "AutoLicGenerator.exe", "config-autogenerator.xml", "DEMO", "Kunde", "CODE", -1, ref keys, ref error));
+            Assert.Equal(2, keys.Count);
         }
     }
 }

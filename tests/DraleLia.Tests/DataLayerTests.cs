@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Data.SqlClient;
 using de.renvonex.common.swbase;
 using DraleLia;
@@ -32,6 +33,11 @@ namespace DraleLia.Tests
             Assert.True(dbp.getInt("select count(*) as anz from tblBlacklist where Projectname = '" + name + "'", "anz") == 1);
             Assert.Equal(-5, dbp.getInt("select nothing from nowhere", "x", -5));
             Assert.Throws<SqlException>(() => dbp.execQuery("insert into nowhere values (1)"));
+
+            // a password with the separator in it stays one value
+            SJDBProperty other = new SJDBProperty("DraleLiaDB", ConnectionString);
+            Assert.True(other.open("lp", "a;b\"c"));
+            Assert.Equal("a;b\"c", new SqlConnectionStringBuilder(other.ConnectionString).Password);
         }
 
         [Fact]
@@ -88,6 +94,80 @@ namespace DraleLia.Tests
             Assert.False(dbp.existsRecord("select * from tblWASRequest" + where));
         }
 
+        private static Blacklist addBlacklist(Blacklists bls, string name)
+        {
+            Blacklist bl = new Blacklist();
+            bl.initObject(bls);
+            bls.Add(bl);
+            bl.getFieldByName("Projectname").AsString = name;
+            return bl;
+        }
+
+        [Fact]
+        public void DeleteObjectRemovesOnlyThatObject()
+        {
+            SJDBProperty dbp = Open();
+            string name = "d" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Blacklists stored = new Blacklists();
+            Blacklist first = addBlacklist(stored, name), second = addBlacklist(stored, name);
+            Assert.True(stored.storeCollInDB(dbp));
+            Assert.True(stored.isInCollAndNotDeleted(first));
+            Assert.True(stored.deleteObject(dbp, first));
+            Assert.False(stored.isInCollAndNotDeleted(first));
+            Assert.Same(second, Assert.Single(stored));
+            Assert.Equal(1, dbp.getInt("select count(*) as anz from tblBlacklist where Projectname = '" + name + "'", "anz"));
+
+            // new objects, the last one after an earlier removal
+            Blacklists fresh = new Blacklists();
+            Blacklist a = addBlacklist(fresh, name), b = addBlacklist(fresh, name), c = addBlacklist(fresh, name);
+            Assert.True(fresh.deleteObject(dbp, a));
+            Assert.True(fresh.deleteObject(dbp, c));
+            Assert.Same(b, Assert.Single(fresh));
+        }
+
+        [Fact]
+        public void FamilyPagesAndSorting()
+        {
+            Histories hists = new Histories();
+            for (int i = 0; i < 2; i++)
+            {
+                History h = new History();
+                h.initObject(hists);
+                hists.Add(h);
+                h.getFieldByName("Try").AsInteger = 1;
+                h.getFieldByName("Result").AsInteger = i;
+            }
+            hists.integrateToFamily("Try", "1", "Result", "1");
+            foreach (History h in hists)
+                Assert.Equal(1, h.getFieldByName("Result").AsInteger);
+
+            SJDBProperty dbp = Open();
+            string name = "p" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Blacklists bls = new Blacklists();
+            for (int i = 0; i < 5; i++)
+                addBlacklist(bls, name + i);
+            Assert.True(bls.storeCollInDB(dbp));
+            string where = " from tblBlacklist where Projectname like '" + name + "%'";
+            Blacklists page = new Blacklists();
+            page.Listlen = 2;
+            Assert.True(page.readCollFromDBasPart(dbp, "select *" + where + " order by Projectname", "select count(*) as anz" + where));
+            Assert.True(page.loadNextParts(dbp));
+            Assert.Equal(name + "2", ((Blacklist)page[0]).getFieldByName("Projectname").AsString);
+
+            SWBaseObjects values = new SWBaseObjects("de.renvonex.common.swbase.SWBaseObject");
+            values.FieldDefs.add("v", SWBaseConstants.DOUBLE, SWBaseConstants.FT_DATABASE, true);
+            foreach (double v in new[] { 0.0005, 0.0, 3e12, -3e12 })
+            {
+                SWBaseObject o = new SWBaseObject();
+                o.initObject(values);
+                values.Add(o);
+                o.getFieldByName("v").AsDouble = v;
+            }
+            values.Sortfield = "v";
+            values.Sort();
+            Assert.Equal(new[] { -3e12, 0.0, 0.0005, 3e12 }, values.ToArray().Select(o => ((SWBaseObject)o).getFieldByName("v").AsDouble));
+        }
+
         private static void storeBlacklist(SJDBProperty dbp, string name)
         {
             Blacklists bls = new Blacklists();
@@ -112,6 +192,18 @@ namespace DraleLia.Tests
             Assert.True(dbp.commit());
             Assert.False(dbp.existsRecord("select * from tblBlacklist where Projectname = '" + name + "-a'"));
             Assert.True(dbp.existsRecord("select * from tblBlacklist where Projectname = '" + name + "-b'"));
+
+            // a query inside the transaction leaves it open
+            Assert.True(dbp.startTransaction());
+            storeBlacklist(dbp, name + "-c");
+            Assert.True(dbp.existsRecord("select * from tblBlacklist where Projectname = '" + name + "-c'"));
+            Assert.True(dbp.commit());
+            Assert.True(dbp.existsRecord("select * from tblBlacklist where Projectname = '" + name + "-c'"));
+
+            // no transaction without a connection
+            dbp.ConnectionString = "Data Source=127.0.0.1,1;Initial Catalog=DraleLia;Connect Timeout=2;Encrypt=false";
+            Assert.ThrowsAny<Exception>(() => dbp.startTransaction());
+            Assert.False(dbp.inTransactionMode);
         }
 
         [Fact]

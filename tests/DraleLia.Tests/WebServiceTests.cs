@@ -79,6 +79,10 @@ namespace DraleLia.Tests
             dbp.execQuery("update tblWASRequest set IPAddress = '192.0.2.7' where idWASRequest = (select idxWASRequest from tblToAcknowledge where idToAcknowledge = " + third + ")");
             Assert.Equal(DraleLiaConstants.lpwSecurityError.ToString(), Soap.Call("Acknowledge", "ticket", "t", "ackID", third, "ok", true).Value);
             Assert.Equal(DraleLiaConstants.lpwSecurityError.ToString(), Soap.Call("Acknowledge", "ticket", "t", "ackID", second, "ok", true).Value);
+
+            // cleaning the acknowledges of another request keeps this one
+            Assert.True(new WSWorker().cleanToAcknowledge(dbp, int.MaxValue));
+            Assert.Equal(1, Int("select count(*) as v from tblToAcknowledge where idToAcknowledge = " + third));
         }
 
         [Fact]
@@ -135,7 +139,8 @@ namespace DraleLia.Tests
         [Fact]
         public void RefreshTestConfigurationAndVersion()
         {
-            Assert.Equal("0", Soap.Call("Refresh", "ticket", "t").Value);
+            Assert.Equal("0", Soap.Call("Refresh", "ticket", SWUtil.getTicket(RequestKey)).Value);
+            Assert.Equal(DraleLiaConstants.lpwSecurityError.ToString(), Soap.Call("Refresh", "ticket", "t").Value);
             string all = Soap.Call("TestConfiguration", "project", "", "moduleID", "").Value;
             Assert.Contains("Testing project 'DemoProject'", all);
             Assert.Contains("Testing project 'DemoStrict'", all);

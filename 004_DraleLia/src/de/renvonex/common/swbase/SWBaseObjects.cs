@@ -688,9 +688,9 @@ namespace de.renvonex.common.swbase
 			{
 				if (this[i] == (System.Object) obj)
 				{
-					// The result is true only when obj is in the list and marked deleted. It is
-					// false when obj is absent or not deleted.
-					if (((SWBaseObject) this[i]).State == SWBaseConstants.OS_DELETE || ((SWBaseObject) this[i]).State == SWBaseConstants.OS_DELETED)
+					// The result is true only when obj is in the list and not marked deleted. It is
+					// false when obj is absent or deleted.
+					if (((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETE && ((SWBaseObject) this[i]).State != SWBaseConstants.OS_DELETED)
 					{
 						returnbool = true;
 					}
@@ -721,9 +721,8 @@ namespace de.renvonex.common.swbase
 							log.Debug("Object to delete is new...");
 						}
 						// A new object has no database row, so it leaves the list at once. Its
-						// Index is used as the list position, so it must equal the object's
-						// current place in the list.
-						this.RemoveAt(obj.Index);
+						// Index is no list position, so the object itself is removed.
+						this.Remove(obj);
 						break;
 					
 					// The object is only marked deleted here. The database row goes in the
@@ -731,9 +730,8 @@ namespace de.renvonex.common.swbase
 					// moved its state to OS_DELETED.
 					case SWBaseConstants.OS_NORM: 
 						obj.State = SWBaseConstants.OS_DELETE;
-						// storeCollInDB also calls removeDeleted, which can shift positions in the
-						// list before RemoveAt(obj.Index) runs, so Index must still match the list
-						// position at that point.
+						// storeCollInDB also calls removeDeleted, which already takes the deleted
+						// object out of the list; Remove below then finds nothing to remove.
 						if (!this.storeCollInDB(dbp))
 						{
 							log.Error("Saving data after deletion failed.");
@@ -745,7 +743,7 @@ namespace de.renvonex.common.swbase
 							{
 								log.Debug("Remove deleted object from collection...");
 							}
-							this.RemoveAt(obj.Index);
+							this.Remove(obj);
 						}
 						break;
 					
@@ -815,9 +813,9 @@ namespace de.renvonex.common.swbase
 			}
 			for (int i = 0; i < this.Count; i++)
 			{
-				// Only objects whose two fields already equal the given values are written back
-				// and flagged as changed.
-				if (((SWBaseObject) this[i]).getFieldByName(sFieldname1).AsString.Equals(sVal1) && ((SWBaseObject) this[i]).getFieldByName(sFieldname2).AsString.Equals(sVal2))
+				// Every object whose two fields do not both equal the given values is overwritten
+				// with them and flagged as changed.
+				if (! (((SWBaseObject) this[i]).getFieldByName(sFieldname1).AsString.Equals(sVal1) && ((SWBaseObject) this[i]).getFieldByName(sFieldname2).AsString.Equals(sVal2)) )
 				{
 					((SWBaseObject) this[i]).getFieldByName(sFieldname1).putAsString(sVal1);
 					((SWBaseObject) this[i]).getFieldByName(sFieldname2).putAsString(sVal2);
@@ -979,9 +977,9 @@ namespace de.renvonex.common.swbase
 			}
 			try
 			{
-				// The next page is read from listpos + 1, while readCollFromDBasPart and
-				// loadPrevParts read from listpos.
-				returnbool = this.readPartFromDB(dbp, listpos + 1, listlen);
+				// The next page is read from listpos, as readCollFromDBasPart and loadPrevParts
+				// read theirs.
+				returnbool = this.readPartFromDB(dbp, listpos, listlen);
 			}
 			catch (System.Exception e)
 			{

@@ -144,7 +144,8 @@ namespace de.renvonex.common.swbase
 					log.Debug(" no 'Password' in connection string. Using password from open...");
 					if(!sConnectionString.EndsWith(";"))
 						sConnectionString += ";";
-					sConnectionString = sConnectionString + "Password=" + thePassword;
+					// quoted, so that a ';' or '"' in the password stays part of it
+					sConnectionString = sConnectionString + "Password=\"" + thePassword.Replace("\"", "\"\"") + "\"";
 				}
 				else
 					log.Debug("  found and use 'Password' in connection string...");
@@ -397,6 +398,7 @@ namespace de.renvonex.common.swbase
 			catch(Exception e)
 			{
 				log.Error("Error at commiting transaction.", e);
+				qryTA.setFree();
 				result = false;
 			}
 			return result;
@@ -422,6 +424,7 @@ namespace de.renvonex.common.swbase
 			catch(Exception e)
 			{
 				log.Error("Error at Rollback of transaction.", e);
+				qryTA.setFree();
 				result = false;
 			}
 			return result;
@@ -649,6 +652,8 @@ namespace de.renvonex.common.swbase
 			catch(Exception e)
 			{
 				log.Error("Error at starting transaction.", e);
+				setFree();
+				throw;
 			}
 		}
 		public virtual void commitTA()
@@ -669,6 +674,8 @@ namespace de.renvonex.common.swbase
 			catch(Exception e)
 			{
 				log.Error("Error at commiting transaction.", e);
+				dbpParent.inTransactionMode = false;
+				throw;
 			}
 		}
 		public virtual void rollbackTA()
@@ -689,6 +696,8 @@ namespace de.renvonex.common.swbase
 			catch(Exception e)
 			{
 				log.Error("Error at transaction Rollback.", e);
+				dbpParent.inTransactionMode = false;
+				throw;
 			}
 		}
 		public virtual void execSQL()
@@ -745,7 +754,8 @@ namespace de.renvonex.common.swbase
 			if(datareader != null && ! datareader.IsClosed)
 				datareader.Close();
 
-			if(con.State == System.Data.ConnectionState.Open)
+			// a transaction keeps its connection open until commit or rollback
+			if(!dbpParent.inTransactionMode && con.State == System.Data.ConnectionState.Open)
 			{
 				log.Debug("close Connection in close()");
 				con.Close();
@@ -945,7 +955,7 @@ namespace de.renvonex.common.swbase
 							log.Debug("No of fields: " + System.Convert.ToInt32(sQRY.ResultSet.FieldCount));
 							if(sQRY.ResultSet.IsDBNull(0))
 								log.Warn("identity value is null!");
-							int idVal = System.Convert.ToInt32(sQRY.ResultSet["id"]);
+							int idVal = sQRY.ResultSet.IsDBNull(0) ? 0 : System.Convert.ToInt32(sQRY.ResultSet["id"]);
 							if(!sQRY.ResultSet.IsDBNull(0))
 								fFields.valueToIDField(idVal);
 							else
@@ -1197,9 +1207,7 @@ namespace de.renvonex.common.swbase
 						case 5:
 						case 131:
 						{
-							// in Integer umrechnen: mit 1000 multiplizieren.
-							double diff = (myField.AsDouble - p.getFieldByName(collection.Sortfield).AsDouble) * 1000;
-							iResult = (int)diff;
+							iResult = myField.AsDouble.CompareTo(p.getFieldByName(collection.Sortfield).AsDouble);
 							break;
 						}
 						case 133:
