@@ -64,11 +64,12 @@ Public Class Form1
             report1.SetParameterValue("Parcours", Get_Option(2))
             report1.SetParameterValue("Spruch", Get_Option(3))
             report1.Design()
-            report1.Dispose()
 
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            report1.Dispose()
         End Try
 
 
@@ -100,15 +101,19 @@ Public Class Form1
         Da.SelectCommand = Cmd
 
         ' The table name "Daten" is the one Design_Report enables with GetDataSource("Daten").
-        Da.Fill(Get_Tabledata, "Daten")
+        Try
+            Da.Fill(Get_Tabledata, "Daten")
+        Finally
+            Sqlconnection1.Dispose()
+        End Try
 
     End Function
 
     Function Get_Option(onr As Integer) As String
 
 
+        Dim Sqlconnection1 As New SqlConnection
         Try
-            Dim Sqlconnection1 As New SqlConnection
             Dim dset As New DataSet
             dset.Tables.Clear()
 
@@ -133,6 +138,8 @@ Public Class Form1
 
         Catch ex As Exception
             Return ""
+        Finally
+            Sqlconnection1.Dispose()
         End Try
 
 

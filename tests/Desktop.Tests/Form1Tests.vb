@@ -47,6 +47,13 @@ Public Class Form1Tests
             f.Show()
             Assert.Equal("Parcours Nord", f.Get_Option(2))
             Assert.Equal("", f.Get_Option(424242))
+
+            ' each call gives its connection back: a pool of one serves them all
+            f.Connectionstring &= ";Max Pool Size=1;Connect Timeout=3"
+            For i = 1 To 2
+                Assert.Equal("Parcours Nord", f.Get_Option(2))
+                Assert.Single(f.Get_Tabledata("SELECT Inhalt FROM optionen WHERE optionnr = 3", False, True).Tables(0).Rows)
+            Next
         End Using
     End Sub
 
