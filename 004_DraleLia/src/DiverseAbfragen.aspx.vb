@@ -12,7 +12,7 @@ Public Class DiverseAbfragen
         End If
     End Sub
 
-    Private Sub LoadData(ByVal sql As String)
+    Private Sub LoadData(ByVal sql As String, Optional ByVal rebind As Boolean = True)
 
         Try
             ' Only SQL that matches a value from the drop-down's own list is run; anything else
@@ -40,10 +40,11 @@ Public Class DiverseAbfragen
 
             Next
 
-            RadGrid1.Rebind()
+            ' The grid's own request for data only takes the data source; it binds it itself.
+            If rebind Then RadGrid1.Rebind()
 
         Catch ex As Exception
-
+            ClientScript.RegisterStartupScript(Me.GetType(), "error", "alert(" & HttpUtility.JavaScriptStringEncode(ex.Message, True) & ");", True)
         End Try
 
     End Sub
@@ -89,7 +90,7 @@ Public Class DiverseAbfragen
     Private Sub RadGrid1_NeedDataSource(sender As Object, e As Telerik.Web.UI.GridNeedDataSourceEventArgs) Handles RadGrid1.NeedDataSource
 
         ' Nothing is cached, so every sort and page change reruns the selected query.
-        LoadData(RadComboBox1.SelectedValue)
+        LoadData(RadComboBox1.SelectedValue, False)
 
     End Sub
 

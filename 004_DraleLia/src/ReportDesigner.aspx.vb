@@ -61,6 +61,7 @@ Public Class ReportDesigner
     ''' visit and the designer keeps its default size. A value that does not parse becomes 0.
     ''' </summary>
     Protected Overloads Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
         If String.IsNullOrEmpty(Request.QueryString("clientHeight")) Or String.IsNullOrEmpty(Request.QueryString("clientWidth")) Then
             Me._isFirstTime = True
             Return
@@ -82,9 +83,9 @@ Public Class ReportDesigner
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
         If Not Page.IsPostBack Then
             Try
-                ' Without a Reportnr value this line throws. The Catch below then skips the rest
-                ' of the block, including restoring the list selections.
-                If Request.QueryString("Reportnr").ToString <> "" Then
+                ' Without a Reportnr value the designer is hidden; the list selections are restored
+                ' either way.
+                If Request.QueryString("Reportnr") <> "" Then
                     Dim h As New clsDatahandling
                     Dim d As New DataSet
                     Dim reportId As Integer
@@ -117,7 +118,7 @@ Public Class ReportDesigner
         End If
     End Sub
     Public Sub Open_Report(ByVal reportnr As Integer)
-        Dim Url As String = Server.MapPath("/default.aspx")
+        Dim Url As String = ResolveUrl("~/default.aspx")
         Response.Write("<SCRIPT LANGUAGE='JavaScript'>window.open('" & Url & "', '_blank');</SCRIPT>")
     End Sub
     ''' <summary>
@@ -161,7 +162,7 @@ Public Class ReportDesigner
             WebReport1.Report.RegisterData(DataSet)
             WebReport1.DesignReport = True
         Catch ex As Exception
-            MsgBox(ex.Message)
+            ClientScript.RegisterStartupScript(Me.GetType(), "error", "alert(" & HttpUtility.JavaScriptStringEncode(ex.Message, True) & ");", True)
         End Try
     End Sub
     ''' <summary>
@@ -205,7 +206,7 @@ Public Class ReportDesigner
     ''' </summary>
     Protected Sub WebReport1_SaveDesignedReport(sender As Object, e As SaveDesignedReportEventArgs) Handles WebReport1.SaveDesignedReport
         Dim filename As String
-        If Request.QueryString("Reportnr").ToString <> "" Then
+        If Request.QueryString("Reportnr") <> "" Then
 
             Dim h As New clsDatahandling
             Dim d As New DataSet

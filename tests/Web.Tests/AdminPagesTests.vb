@@ -92,6 +92,11 @@ Public Class AdminPagesTests
             Assert.Equal(200, b.Status)
             Assert.Equal("<Report Name=""Test""/>", IO.File.ReadAllText(saved))
             Assert.Contains("&lt;Report Name=&quot;Test&quot;/&gt;", b.Html)
+
+            ' a report whose data can't be read says why
+            Browser.Exec("INSERT INTO web_report (Bezeichnung, Parent, Folder, SQL, SQLType, Reportdatei, Dokumentnr) VALUES ('Kaputt', 1, 0, 'SELECT x FROM nirgends', 'SQL', '" & file & "', -1)")
+            Dim broken As String = Browser.Scalar("SELECT id FROM web_report WHERE Bezeichnung = 'Kaputt' AND Reportdatei = '" & file & "'").ToString()
+            Assert.Contains("nirgends", New Browser().Get("Administration/ReportDesigner.aspx?Reportnr=" & broken).Html)
         Finally
             Browser.Exec("DELETE FROM web_report WHERE Reportdatei = '" & file & "'")
             If IO.File.Exists(saved) Then IO.File.Delete(saved)
