@@ -171,10 +171,7 @@ namespace DraleLia.Tests
         private static void storeBlacklist(SJDBProperty dbp, string name)
         {
             Blacklists bls = new Blacklists();
-            Blacklist bl = new Blacklist();
-            bl.initObject(bls);
-            bls.Add(bl);
-            bl.getFieldByName("Projectname").AsString = name;
+            addBlacklist(bls, name);
             Assert.True(bls.storeCollInDB(dbp));
         }
 
