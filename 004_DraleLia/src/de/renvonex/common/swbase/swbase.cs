@@ -21,7 +21,7 @@ namespace de.renvonex.common.swbase
 		private bool bOpen = false;
 		private SJQueries queries = null;
 		private System.Collections.ArrayList alQueries;
-		private int mode = 1;
+		private int mode = SWBaseConstants.MODE_MSSQL;
 
 		private static log4net.ILog log = log4net.LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType);
 		public bool inTransactionMode = false;
@@ -442,7 +442,7 @@ namespace de.renvonex.common.swbase
 		{
 			log.Debug("SJQueries instantiated...");
 			this.dbp = dbp;
-			for(int i = 0; i < 20; i++)
+			for(int i = 0; i < SWBaseConstants.MINSJQUERIES; i++)
 			{
 				SJQuery q = new SJQuery(dbp, i);
 				this.Add(q);
@@ -462,9 +462,9 @@ namespace de.renvonex.common.swbase
 					{
 						int idx = (lastqry + i + 1) % this.Count;
 						SJQuery q = (SJQuery)this[idx];
-						if(q.State != 4)
+						if(q.State != SWBaseConstants.QRY_USED)
 						{
-							q.State = 4;
+							q.State = SWBaseConstants.QRY_USED;
 							res = q;
 							lastqry = idx;
 							log.Info("  use SJQuery (" + idx + ")");
@@ -478,18 +478,18 @@ namespace de.renvonex.common.swbase
 					if(res == null)
 					{	// keinen Freien gefunden
 						log.Info("  no free SJQuery found...");
-						if(this.Count < 100)
+						if(this.Count < SWBaseConstants.MAXSJQUERIES)
 						{
 							log.Info("    create a new SJQuery (" + this.Count + 1 +
 								")...");
 							res = new SJQuery(dbp, this.Count);
-							res.State = 4;
+							res.State = SWBaseConstants.QRY_USED;
 							this.Add(res);
 							lastqry = this.Count - 1;
 						}
 						else
 						{	// zu viele
-							log.Error("  limit (" + 100 +
+							log.Error("  limit (" + SWBaseConstants.MAXSJQUERIES +
 								") exceeded.");
 							throw new SWBaseException("Can not create new SJQuery. Too many in use!");
 						}
@@ -515,7 +515,7 @@ namespace de.renvonex.common.swbase
 		private static log4net.ILog log = log4net.LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType);
 
 		private int idx = -1;
-		private int iState = 0;
+		private int iState = SWBaseConstants.QRY_NEW;
 		private SqlConnection con = null;
 		private SqlCommand cmd = null;
 		private SqlDataReader datareader = null;
@@ -532,7 +532,7 @@ namespace de.renvonex.common.swbase
 				if(log.IsDebugEnabled)
 					log.Debug("SJQuery no " + idx + " instantiates...");
 				this.idx = idx;
-				iState = 1;
+				iState = SWBaseConstants.QRY_INIT;
 				dbpParent = dbp;
 				this.con = new SqlConnection(dbpParent.ConnectionString);
 				this.cmd = new SqlCommand();
@@ -616,7 +616,7 @@ namespace de.renvonex.common.swbase
 						}
 						if(log.IsDebugEnabled)
 							log.Debug("  return connection to pool.");
-						this.State = 2;
+						this.State = SWBaseConstants.QRY_FREE;
 					}
 					else
 					{
@@ -800,8 +800,8 @@ namespace de.renvonex.common.swbase
 		
 		private SWBaseObjects collection = null;
 		private SWDataFields fFields;
-		private int fState = 1;
-		int fInfo = 0;
+		private int fState = SWBaseConstants.OS_NEW;
+		int fInfo = SWBaseConstants.INFO_NOINFO;
 		private bool fInForm = false;
 		
 		private int fIndex = -1;
@@ -868,15 +868,15 @@ namespace de.renvonex.common.swbase
 			if (log.IsDebugEnabled)
 				log.Debug("called SWBaseObject.readFromRecord()...");
 			bool res = true;
-			if(fState != 4)
+			if(fState != SWBaseConstants.OS_DELETED)
 			{
 				try
 				{
 					fFields.readFromRecord(ds);
-					fState = 0;
+					fState = SWBaseConstants.OS_NORM;
 					fChanged = false;
 					fValid = true;
-					fInfo = 108;
+					fInfo = SWBaseConstants.INFO_READ_SUCCEEDED;
 					sLastInfo = "";
 				}
 				catch (Exception e)
@@ -884,7 +884,7 @@ namespace de.renvonex.common.swbase
 					log.Error("Error in SWBaseObject.readFromRecord(table " + collection.FieldDefs.Tablename + ").", e);
 					sLastInfo = e.Message;
 					res = false;
-					fInfo = -105;
+					fInfo = SWBaseConstants.INFO_READ_FAILED;
 				}
 			}
 			else
@@ -899,28 +899,28 @@ namespace de.renvonex.common.swbase
 			if (log.IsDebugEnabled)
 				log.Debug("called SWBaseObject.storeInRecord()...");
 			bool res = true;
-			bool sonda = true;
+			bool doStore = true;
 			SJQuery sQRY = null;
 
 			// Abbruch wenn das ganze Objekt nicht valide ist.
 			if(!fValid)
-				sonda = false;
+				doStore = false;
 
 			// nur speichern, wenn neues Object oder
 			// wenn Objekt im OS_READ steht und Felder angefasst wurden.
-			if((fState == 1) || (fState == 2) || 
-				((fState == 0) && (fChanged || fFields.hasChanges())))
+			if((fState == SWBaseConstants.OS_NEW) || (fState == SWBaseConstants.OS_DELETE) || 
+				((fState == SWBaseConstants.OS_NORM) && (fChanged || fFields.hasChanges())))
 			{
 				// some fields have been changed
-				sonda = true;
+				doStore = true;
 				sQRY = dbp.SJQuery;
 			}
 			else
-				sonda = false;
+				doStore = false;
 
-			if(sonda)
+			if(doStore)
 			{
-				if(fState == 1)
+				if(fState == SWBaseConstants.OS_NEW)
 				{
 					if (log.IsDebugEnabled)
 						log.Debug(" storeInRecord() inserting new...");
@@ -964,10 +964,10 @@ namespace de.renvonex.common.swbase
 						else
 							log.Warn("no fields for INSERT-Operation!");
 						
-						fState = 0;
+						fState = SWBaseConstants.OS_NORM;
 						fChanged = false;
 						fValid = true;
-						fInfo = 109;
+						fInfo = SWBaseConstants.INFO_INSERT_SUCCEEDED;
 						sLastInfo = "";
 					}
 					catch(Exception e)
@@ -976,11 +976,11 @@ namespace de.renvonex.common.swbase
 						log.Error("Error in SWBaseObject.storeInRecord().", e);
 						log.Error("Failed insert-query: " + sQRY.SQL);
 						res = false;
-						fInfo = -104;
+						fInfo = SWBaseConstants.INFO_INSERT_FAILED;
 					}
 				}
 				else
-					if(fState == 0)
+					if(fState == SWBaseConstants.OS_NORM)
 				{
 					if(fChanged || fFields.hasChanges())
 					{
@@ -1003,9 +1003,9 @@ namespace de.renvonex.common.swbase
 								sQRY.SQL = updateStatement;
 								sQRY.execSQL();
 								collection.addUpd();
-								fState = 0;
+								fState = SWBaseConstants.OS_NORM;
 								fChanged = false;
-								fInfo = 110;
+								fInfo = SWBaseConstants.INFO_UPDATE_SUCCEEDED;
 								sLastInfo = "";
 							}
 						}
@@ -1015,12 +1015,12 @@ namespace de.renvonex.common.swbase
 							log.Error("Error in SWBaseObject.storeInRecord().", e);
 							log.Error("Failed update-query: " + sQRY.SQL);
 							res = false;
-							fInfo = -103;
+							fInfo = SWBaseConstants.INFO_UPDATE_FAILED;
 						}
 					}
 				}
 				else
-					if(fState == 2)
+					if(fState == SWBaseConstants.OS_DELETE)
 				{
 					if (log.IsDebugEnabled)
 						log.Debug(" storeInRecord() deleting..." + collection.FieldDefs.Tablename + " (" + fFields.getPKString(dbp) + ")");
@@ -1031,8 +1031,8 @@ namespace de.renvonex.common.swbase
 					{
 						sQRY.execSQL();
 						collection.addDel();
-						fState = 4;
-						fInfo = 111;
+						fState = SWBaseConstants.OS_DELETED;
+						fInfo = SWBaseConstants.INFO_DELETE_SUCCEEDED;
 						fChanged = false;
 						sLastInfo = "";
 					}
@@ -1042,10 +1042,10 @@ namespace de.renvonex.common.swbase
 						log.Error("Error in SWBaseObject.storeInRecord().", e);
 						log.Error("Failed delete-query: " + sQRY.SQL);
 						res = false;
-						fInfo = -102;
+						fInfo = SWBaseConstants.INFO_DELETE_FAILED;
 					}
 				}
-			} // end if sonda
+			} // end if doStore
 			// Org wird für Update und Delete gebraucht.
 			setOrgData();
 			if(sQRY != null)
@@ -1146,15 +1146,15 @@ namespace de.renvonex.common.swbase
 		{
 			if (log.IsDebugEnabled)
 				log.Debug("called SWBaseObject.deleteMe()...");
-			if(State == 1)
+			if(State == SWBaseConstants.OS_NEW)
 			{
-				State = 4;
+				State = SWBaseConstants.OS_DELETED;
 				if (log.IsDebugEnabled)
 					log.Debug("deleteMe() set idx " + Index + " to OS_DELETED");
 			}
-			if(State == 0)
+			if(State == SWBaseConstants.OS_NORM)
 			{
-				State = 2;
+				State = SWBaseConstants.OS_DELETE;
 				if (log.IsDebugEnabled)
 					log.Debug("deleteMe() set idx " + Index + " to OS_DELETE");
 			}
@@ -1194,32 +1194,32 @@ namespace de.renvonex.common.swbase
 				{
 					switch (myField.DatatypeFromDef)
 					{
-						case 2:
-						case 3:
-						case 11:
-						case 16:
-						case 20:
+						case SWBaseConstants.SMALLINT:
+						case SWBaseConstants.INTEGER:
+						case SWBaseConstants.BOOLEAN:
+						case SWBaseConstants.TINYINT:
+						case SWBaseConstants.BIGINT:
 						{
 							iResult = myField.AsInteger - p.getFieldByName(collection.Sortfield).AsInteger;
 							break;
 						}
-						case 4:
-						case 5:
-						case 131:
+						case SWBaseConstants.FLOAT:
+						case SWBaseConstants.DOUBLE:
+						case SWBaseConstants.NUMERIC:
 						{
 							iResult = myField.AsDouble.CompareTo(p.getFieldByName(collection.Sortfield).AsDouble);
 							break;
 						}
-						case 133:
-						case 134:
-						case 135:
+						case SWBaseConstants.DATE:
+						case SWBaseConstants.TIME:
+						case SWBaseConstants.TIMESTAMP:
 						{
 							iResult = myField.AsDate.CompareTo(p.getFieldByName(collection.Sortfield).AsDate);
 							break;
 						}
-						case 129:
-						case 200:
-						case 201:
+						case SWBaseConstants.CHAR:
+						case SWBaseConstants.VARCHAR:
+						case SWBaseConstants.LONGVARCHAR:
 						{
 							iResult = myField.AsString.CompareTo(p.getFieldByName(collection.Sortfield).AsString);
 							break;
