@@ -23,17 +23,17 @@ namespace DraleLia
 			// These field names must match those used with getFieldByName elsewhere, such as
 			// idxWASActivation, Try, Result and NextCheckLicence.
 			FieldDefs.Tablename = "tblHistory";
-			FieldDefs.add("idHistory", SWBaseConstants.INTEGER, 4, false);
-			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("idxWASActivation", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("Active", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("Try", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("Result", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("NextCheckLicence", 133, 1, true);
-			FieldDefs.add("Created", SWBaseConstants.DATE, 1, true);
-			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, 1, true, 40);
-			FieldDefs.add("Modified", SWBaseConstants.DATE, 1, true);
-			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, 1, true, 40);
+			FieldDefs.add("idHistory", SWBaseConstants.INTEGER, SWBaseConstants.FT_DBKEYID, false);
+			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("idxWASActivation", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Active", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Try", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Result", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("NextCheckLicence", SWBaseConstants.DATE, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Created", SWBaseConstants.DATE, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, SWBaseConstants.FT_DATABASE, true, 40);
+			FieldDefs.add("Modified", SWBaseConstants.DATE, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, SWBaseConstants.FT_DATABASE, true, 40);
 		}
 	}
 

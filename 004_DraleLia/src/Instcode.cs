@@ -116,14 +116,14 @@ namespace DraleLia
 			if (log.IsDebugEnabled)
 				log.Debug("Instcodes is instantiated");
 			FieldDefs.Tablename = "tblInstcode";
-			FieldDefs.add("idInstcode", SWBaseConstants.INTEGER, 4, false);
-			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("Code", SWBaseConstants.INTEGER, 1, true);
-			FieldDefs.add("Instcode", SWBaseConstants.VARCHAR, 1, true, 50);
-			FieldDefs.add("Created", SWBaseConstants.DATE, 1, true);
-			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, 1, true, 40);
-			FieldDefs.add("Modified", SWBaseConstants.DATE, 1, true);
-			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, 1, true, 40);
+			FieldDefs.add("idInstcode", SWBaseConstants.INTEGER, SWBaseConstants.FT_DBKEYID, false);
+			FieldDefs.add("idxWASRequest", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Code", SWBaseConstants.INTEGER, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("Instcode", SWBaseConstants.VARCHAR, SWBaseConstants.FT_DATABASE, true, 50);
+			FieldDefs.add("Created", SWBaseConstants.DATE, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("CreatedBy", SWBaseConstants.VARCHAR, SWBaseConstants.FT_DATABASE, true, 40);
+			FieldDefs.add("Modified", SWBaseConstants.DATE, SWBaseConstants.FT_DATABASE, true);
+			FieldDefs.add("ModifiedBy", SWBaseConstants.VARCHAR, SWBaseConstants.FT_DATABASE, true, 40);
 		}
 
 		/// <summary>

@@ -21,16 +21,16 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblToAcknowledge";
 
-			FieldDefs.add("idToAcknowledge",SWBaseConstants.INTEGER,4,false);
-			FieldDefs.add("idxWASRequest",SWBaseConstants.INTEGER,1,false);
-			FieldDefs.add("idxWASActivation",SWBaseConstants.INTEGER,1,false);
-			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,1,false);
-			FieldDefs.add("AckType",SWBaseConstants.INTEGER,1,false);			
-			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,1,true,255);
-			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
-			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("idToAcknowledge",SWBaseConstants.INTEGER,SWBaseConstants.FT_DBKEYID,false);
+			FieldDefs.add("idxWASRequest",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,false);
+			FieldDefs.add("idxWASActivation",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,false);
+			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,false);
+			FieldDefs.add("AckType",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,false);			
+			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
 			 			
 		}
 		private void InitBlock()

@@ -24,19 +24,19 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblWASActivation";
 
-			FieldDefs.add("idWASActivation",SWBaseConstants.INTEGER,4,false);
-			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,1,true,50);
-			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,1,true,50);
-			FieldDefs.add("Keytype",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("Entrykey",SWBaseConstants.VARCHAR,1,true,255);
-			FieldDefs.add("IsLocked",SWBaseConstants.BOOLEAN,1,true);
-			FieldDefs.add("Tries",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("MaxTries",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("CheckLicenceDays",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
-			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
+			FieldDefs.add("idWASActivation",SWBaseConstants.INTEGER,SWBaseConstants.FT_DBKEYID,false);
+			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);
+			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);
+			FieldDefs.add("Keytype",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Entrykey",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);
+			FieldDefs.add("IsLocked",SWBaseConstants.BOOLEAN,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Tries",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("MaxTries",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("CheckLicenceDays",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
 			 			
 		}
 		private void InitBlock()

@@ -23,30 +23,30 @@ namespace DraleLia
    
 			FieldDefs.Tablename = "tblWASRequest";
 
-			FieldDefs.add("idWASRequest",SWBaseConstants.INTEGER,4,false);
-			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,1,true,50);
-			FieldDefs.add("LicenceID",SWBaseConstants.VARCHAR,1,true,255);	
-			FieldDefs.add("eMail",SWBaseConstants.VARCHAR,1,true,255);	
+			FieldDefs.add("idWASRequest",SWBaseConstants.INTEGER,SWBaseConstants.FT_DBKEYID,false);
+			FieldDefs.add("Projectname",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);
+			FieldDefs.add("LicenceID",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
+			FieldDefs.add("eMail",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
 
-			FieldDefs.add("TheKey",SWBaseConstants.VARCHAR,1,true,255);
-			FieldDefs.add("FileVersion",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("FileDate",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("LPVersion",SWBaseConstants.VARCHAR,1,true,50);	
-			FieldDefs.add("Customername",SWBaseConstants.VARCHAR,1,true,255);	
-			FieldDefs.add("OEMname",SWBaseConstants.VARCHAR,1,true,255);	
-			FieldDefs.add("RunNo",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,1,true,50);	
-			FieldDefs.add("IPAddress",SWBaseConstants.VARCHAR,1,true,50);	
-			FieldDefs.add("RequestTime",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,1,true,255);	
-			FieldDefs.add("Requesttype",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("Result",SWBaseConstants.INTEGER,1,true);
-			FieldDefs.add("Hostname",SWBaseConstants.VARCHAR,1,true,255);	
-			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,1,true,40);
-			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,1,true);
-			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,1,true,40);
-			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,32,false);
+			FieldDefs.add("TheKey",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);
+			FieldDefs.add("FileVersion",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("FileDate",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("LPVersion",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);	
+			FieldDefs.add("Customername",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
+			FieldDefs.add("OEMname",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
+			FieldDefs.add("RunNo",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("ModuleID",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);	
+			FieldDefs.add("IPAddress",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,50);	
+			FieldDefs.add("RequestTime",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Ticket",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
+			FieldDefs.add("Requesttype",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Result",SWBaseConstants.INTEGER,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("Hostname",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,255);	
+			FieldDefs.add("Created",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("CreatedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
+			FieldDefs.add("Modified",SWBaseConstants.TIMESTAMP,SWBaseConstants.FT_DATABASE,true);
+			FieldDefs.add("ModifiedBy",SWBaseConstants.VARCHAR,SWBaseConstants.FT_DATABASE,true,40);
+			FieldDefs.add("idxHistory",SWBaseConstants.INTEGER,SWBaseConstants.FT_DBIFEXISTS,false);
 					 
 		}
 		private void InitBlock()
