@@ -58,7 +58,7 @@ namespace DraleLia
 				/*
 				 * first delete key file (so we can be sure that it is a new key
 				 */
-				string algoutput = SWUtil.fitPath(algpath) + "algoutput.xml";
+				string algoutput = SWUtil.fitPath(algpath) + DraleLiaConstants.ALGOUTPUTFILE;
                 if (log.IsDebugEnabled) log.Debug("Deleting file '" + algoutput + "'...");
 				// File.Delete does nothing when the file is absent, so the first run needs no
 				// special case.
@@ -99,7 +99,7 @@ namespace DraleLia
 				ds.Tables["Registration"].Rows[0]["InstallationCode"] = instcode;
 				if (copyProtection >= 0) ds.Tables["Registration"].Rows[0]["CopyProtection"] = Convert.ToString(copyProtection);
 
-				string orderfile = SWUtil.fitPath(algpath) + "lpweborder.xml";
+				string orderfile = SWUtil.fitPath(algpath) + DraleLiaConstants.ALGORDERFILE;
                 if (log.IsDebugEnabled) log.Debug("Writing orderfile...");
 				// Both file names are fixed inside algpath, so each run overwrites the order and
 				// output files of the previous run.
@@ -148,7 +148,7 @@ namespace DraleLia
 						else
 						{
 							log.Error("Can not read ALG results from file '"+algoutput+"'.");
-							rc = 3012;
+							rc = DraleLiaConstants.lpwBadALGOutput;
 						}
 					}
 					else
@@ -156,12 +156,12 @@ namespace DraleLia
 						log.Warn("No outputfile '"+algoutput+"' found!");
 						// This path and the unreadable-output path set rc but leave error
 						// unchanged. Only a nonzero exit code fills in error.
-						rc = 3012;
+						rc = DraleLiaConstants.lpwBadALGOutput;
 					}
 				}
 				else
 				{
-					rc = 3013;
+					rc = DraleLiaConstants.lpwALGfailed;
 					log.Error("ALG failed with errorcode "+errorcode);
 					error = "AutoLicGenerator failed with code " + errorcode + ":\r\n   ";
 					// Codes outside 1 to 13 get only the prefix, with no description.
@@ -223,7 +223,7 @@ namespace DraleLia
 				log.Error("execALG failed.", e);
 				// Any exception also maps to 3013, including failure to write the order file or
 				// start the process. Error is not set here.
-				rc = 3013;
+				rc = DraleLiaConstants.lpwALGfailed;
 			}
 			return rc;
 		}

@@ -80,11 +80,11 @@ namespace DraleLia
 					}
 					catch
 					{
-						KeyType = 0; // Standard
+						KeyType = DraleLiaConstants.KEYTYPE_STANDARD;
 						log.Error("KeyType is no number. Setting to KEYTYPE_STANDARD...");
 					}
 				}
-				else KeyType = 0; // Standard
+				else KeyType = DraleLiaConstants.KEYTYPE_STANDARD;
 
 				if (rc == 0)
 				{
@@ -94,7 +94,7 @@ namespace DraleLia
 			catch (Exception e)
 			{
 				log.Error("readFromNodeList in config failed", e);
-				rc = 3002;
+				rc = DraleLiaConstants.lpwLoadConfigFailed;
 			}
 
 			return rc;

@@ -54,16 +54,16 @@ namespace DraleLia
 								this.Add(key);
 							}
 						}
-						if (rc == 0 && Count == 0) rc = 3017;
+						if (rc == 0 && Count == 0) rc = DraleLiaConstants.lpwNoOutput;
 					}
-					else rc = 3017;
+					else rc = DraleLiaConstants.lpwNoOutput;
 				}
-				else rc = 3016;
+				else rc = DraleLiaConstants.lpwLoadOutputFailed;
 			}
 			catch (Exception e)
 			{
 				log.Error("Error in readFromXML", e);
-				rc = 3002;
+				rc = DraleLiaConstants.lpwLoadConfigFailed;
 			}
 
 			return rc;
@@ -94,7 +94,7 @@ namespace DraleLia
 			catch (Exception e)
 			{
 				log.Error("Protocolling answer keys failed", e);
-				rc = 3999; // general error
+				rc = DraleLiaConstants.lpwUnknownError; // general error
 			}
 			return rc;
 		}
@@ -127,7 +127,7 @@ namespace DraleLia
 				// Keys recorded before the exception stay recorded, although the caller receives
 				// 3999.
 				log.Error("getAndProtocollAllKeysOfType() failed.", e);
-				rc = 3999;
+				rc = DraleLiaConstants.lpwUnknownError;
 			}
 			return rc;
 		}

@@ -133,9 +133,9 @@ namespace DraleLia
 		/// </summary>
 		public int storeAll(int errCode, int cmdtype, ref int ackId)
 		{
-			// Returns 0 on success and 3008 on any storage failure; ackId stays -1 unless an
-			// acknowledgement row is written.
-			int iret = 0;
+			// Returns lpwNoError on success and lpwStoreError on any storage failure; ackId stays -1
+			// unless an acknowledgement row is written.
+			int iret = DraleLiaConstants.lpwNoError;
 			ackId = -1;
 
 			log.Debug("Now storing data...");
@@ -149,13 +149,13 @@ namespace DraleLia
 					// Order matters: activations are written first so the new activation id exists
 					// for the acknowledgement and history, then histories so their id exists for
 					// the acknowledgement.
-					if (iret==0)
+					if (iret == DraleLiaConstants.lpwNoError)
 					{
 						log.Debug("" + acts.Count + " records of WASActivations...");
 						if (!acts.storeCollInDB(dbp))
 						{
 							log.Error("Storing of WASActivation failed.");
-							iret = 3008;
+							iret = DraleLiaConstants.lpwStoreError;
 						}
 						else
 						{
@@ -167,38 +167,38 @@ namespace DraleLia
 								hist.getFieldByName("idxWASActivation").AsInteger = act.getFieldByName("idWASActivation").AsInteger;
 						}
 					}
-					if (iret==0)
+					if (iret == DraleLiaConstants.lpwNoError)
 					{
 						log.Debug("" + hists.Count + " records of Histories...");
 						if (!hists.storeCollInDB(dbp))
 						{
 							log.Error("Storing of Histories failed.");
-							iret = 3008;
+							iret = DraleLiaConstants.lpwStoreError;
 						}
 						else
 							ack.getFieldByName("idxHistory").AsInteger = hist.getFieldByName("idHistory").AsInteger;
 					}
 					// Answers and acknowledgements are written only for a successful request;
 					// history and activation changes are written either way.
-					if (errCode==0)
+					if (errCode == DraleLiaConstants.lpwNoError)
 					{
-						if (iret==0)
+						if (iret == DraleLiaConstants.lpwNoError)
 						{
 							log.Debug("" + answs.Count + " records of Answers...");
 							if (!answs.storeCollInDB(dbp))
 							{
 								log.Error("Storing of Answers failed.");
-								iret = 3008;
+								iret = DraleLiaConstants.lpwStoreError;
 							}
 						}
-						if (iret==0)
+						if (iret == DraleLiaConstants.lpwNoError)
 							if (ack.getFieldByName("AckType").AsInteger != DraleLiaConstants.ACK_NONE)
 							{
 								log.Debug("" + acks.Count + " records of ToAcknowledges...");
 								if (!acks.storeCollInDB(dbp))
 								{
 									log.Error("Storing of ToAcknowledges failed.");
-									iret = 3008;
+									iret = DraleLiaConstants.lpwStoreError;
 								}
 								else
 									ackId = ack.getFieldByName("idToAcknowledge").AsInteger;
@@ -213,11 +213,11 @@ namespace DraleLia
 				}
 				// After a failure the partial writes are rolled back and a fresh transaction is
 				// opened, so the request row is still stored with result 3008.
-				if (iret == 3008)
+				if (iret == DraleLiaConstants.lpwStoreError)
 				{
 					log.Debug("ROLLBACK");
 					dbp.rollback();
-					req.getFieldByName("result").AsInteger = 3008;
+					req.getFieldByName("result").AsInteger = DraleLiaConstants.lpwStoreError;
 					log.Debug("START TRANSACTION");
 					dbp.startTransaction();
 				}
@@ -229,7 +229,7 @@ namespace DraleLia
 				if (!reqs.storeCollInDB(dbp))
 				{
 					log.Error("WASRequest could not be stored.");
-					iret = 3008;
+					iret = DraleLiaConstants.lpwStoreError;
 					log.Debug("ROLLBACK");
 					dbp.rollback();
 				}
@@ -237,13 +237,13 @@ namespace DraleLia
 				{
 					log.Debug("COMMIT");
 					if (!dbp.commit())
-						iret = 3008;
+						iret = DraleLiaConstants.lpwStoreError;
 				}
 			}
 			catch (Exception e)
 			{
 				log.Error("store to Database failed.", e);
-				iret = 3008;
+				iret = DraleLiaConstants.lpwStoreError;
 				// The rollback is guarded because the exception may come from startTransaction
 				// itself.
 				if (dbp.inTransactionMode)

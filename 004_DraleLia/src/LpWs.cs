@@ -38,7 +38,7 @@ namespace DraleLia
 			{
 				log.Error("ActivateModule fails.",ex);
 				retval=new LPResult();
-				retval.Returncode = 3999;
+				retval.Returncode = DraleLiaConstants.lpwUnknownError;
 			}
 
 			log.Debug("ActivateModule returns with code "
@@ -55,7 +55,7 @@ namespace DraleLia
 			int ackID,
 			bool ok)
 		{
-			int iRetval = 3999;
+			int iRetval = DraleLiaConstants.lpwUnknownError;
 
 			log.Debug("Acknowledge(***, " + ackID + ", "
 				+ System.Convert.ToString(ok) + ") called from "
@@ -77,7 +77,7 @@ namespace DraleLia
 		[WebMethod]
 		public int Refresh(string ticket)
 		{
-			int iRetval = 3999;
+			int iRetval = DraleLiaConstants.lpwUnknownError;
 
 			log.Debug("Refresh called from "
 				+ Context.Request.UserHostAddress.ToString() + "...");
@@ -132,7 +132,7 @@ namespace DraleLia
 		[WebMethod]
 		public int SendCustomerinfo(LPCustomerinfo cust)
 		{
-			int iRetval=3999;
+			int iRetval=DraleLiaConstants.lpwUnknownError;
 			try {
 				log.Debug("SendCustomerinfo called from "
 					+ Context.Request.UserHostAddress.ToString() + "...");
@@ -142,7 +142,7 @@ namespace DraleLia
 			catch(Exception ex)
 			{
 				log.Error("SendCustomerinfo fails.",ex);
-				iRetval=3999;
+				iRetval=DraleLiaConstants.lpwUnknownError;
 			}
 
 			log.Debug("SendCustomerinfo returns with code "

@@ -87,7 +87,7 @@ namespace DraleLia
 			catch (Exception e)
 			{
 				log.Error("doRollback failed",e);
-				iResult =  3009;
+				iResult = DraleLiaConstants.lpwDatabaseError;
 			}
 			return iResult;
 
@@ -107,7 +107,7 @@ namespace DraleLia
 			catch (Exception e)
 			{
 				log.Error("doRollback failed",e);
-				iResult =  3009;
+				iResult = DraleLiaConstants.lpwDatabaseError;
 			}
 			return iResult;
 		}

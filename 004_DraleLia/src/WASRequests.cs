@@ -103,7 +103,7 @@ namespace DraleLia
 							// while 3008 stays the result.
 							if (!hists.storeCollInDB(dbp))
 							{
-								iResult = 3008;
+								iResult = DraleLiaConstants.lpwStoreError;
 								break;
 							}
 						}

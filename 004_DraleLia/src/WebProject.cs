@@ -50,7 +50,7 @@ namespace DraleLia
         private String sGeneratorPath = "";
         private String sGeneratorApp = "AutoLicGenerator.exe";
         private String sGeneratorConfig = "config-autogenerator.xml";
-        private int iNewWebActivationForModule = 2;
+        private int iNewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_ACTIVATED;
         private clModules modules = new clModules();
         private ArrayList alInstCodes = new ArrayList();
 
@@ -368,18 +368,18 @@ namespace DraleLia
                         // Keywords are compared case-insensitively: none=0, required=1,
                         // activated=2, erroneous=3. Unknown text silently becomes 2, with no
                         // warning logged.
-                        NewWebActivationForModule = 2;
+                        NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_ACTIVATED;
                         if (proj.InnerText.ToLower().Equals("none"))
-                            NewWebActivationForModule = 0;
+                            NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_NONE;
                         if (proj.InnerText.ToLower().Equals("required"))
-                            NewWebActivationForModule = 1;
+                            NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_REQUIRED;
                         if (proj.InnerText.ToLower().Equals("activated"))
-                            NewWebActivationForModule = 2;
+                            NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_ACTIVATED;
                         if (proj.InnerText.ToLower().Equals("erroneous"))
-                            NewWebActivationForModule = 3;
+                            NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_ERRONEOUS;
                     }
                 else
-                    NewWebActivationForModule = 2;
+                    NewWebActivationForModule = DraleLiaConstants.WEBACTIVATION_ACTIVATED;
 
                 if (ret == 0)
                     ret = checkData();
@@ -414,7 +414,7 @@ namespace DraleLia
                 log.Error("readFromNodeList in config failed", e);
                 // Any exception leaves the properties read so far in place, and is reported as
                 // 3002.
-                ret = 3002;
+                ret = DraleLiaConstants.lpwLoadConfigFailed;
             }
             return ret;
         }
@@ -425,13 +425,13 @@ namespace DraleLia
         {
             int ret = 0;
             if (ProjectID == "")
-                ret = 3003;
+                ret = DraleLiaConstants.lpwUnsufficientProjectData;
 
             if (ret == 0)
-                if (NewWebActivationForModule < 0 ||
-                  NewWebActivationForModule > 3)
+                if (NewWebActivationForModule < DraleLiaConstants.WEBACTIVATION_NONE ||
+                  NewWebActivationForModule > DraleLiaConstants.WEBACTIVATION_ERRONEOUS)
                 {
-                    ret = 3002;
+                    ret = DraleLiaConstants.lpwLoadConfigFailed;
                     log.Error("NewWebActivationForModule has wrong state " + NewWebActivationForModule + ".");
                 }
             return ret;
@@ -495,7 +495,7 @@ namespace DraleLia
                 s += "  Warning: NoOfAllowedEntryOccur is 0.";
                 warn = true;
             }
-            if (NewWebActivationForModule != 2)
+            if (NewWebActivationForModule != DraleLiaConstants.WEBACTIVATION_ACTIVATED)
             {
                 s += "  Warning: NewWebActivationForModule is not set to default 'activated/done'.";
                 warn = true;
@@ -591,7 +591,7 @@ namespace DraleLia
             catch (Exception e)
             {
                 log.Error("Error in readFromXML", e);
-                ret = 3002;
+                ret = DraleLiaConstants.lpwLoadConfigFailed;
             }
             return ret;
         }
@@ -636,15 +636,15 @@ namespace DraleLia
                     // Count covers projects from all files read so far. A file whose projects are
                     // all duplicates of earlier ones still returns 0.
                     if (ret == 0 && this.Count == 0)
-                        ret = 3005;
+                        ret = DraleLiaConstants.lpwNoProjects;
                 }
                 else
-                    ret = 3005;
+                    ret = DraleLiaConstants.lpwNoProjects;
             }
             catch (Exception e)
             {
                 log.Error("Error in appendFromXML", e);
-                ret = 3002;
+                ret = DraleLiaConstants.lpwLoadConfigFailed;
             }
             return ret;
         }
@@ -955,7 +955,7 @@ namespace DraleLia
         public int saveCustomerInfo(SJDBProperty dbp, CustomerInfos cis)
         {
             // Stays 3999 unless storing succeeds (0) or storeCollInDB reports failure (3008).
-            int ret = 3999;
+            int ret = DraleLiaConstants.lpwUnknownError;
             log.Debug("called saveCustomerInfo()...");
             try
             {
@@ -1001,7 +1001,7 @@ namespace DraleLia
                 if (!cis.storeCollInDB(dbp))
                 {
                     log.Error("Customerinfo could not be stored.");
-                    ret = 3008;
+                    ret = DraleLiaConstants.lpwStoreError;
                 }
                 else
                     ret = 0;
@@ -1009,7 +1009,7 @@ namespace DraleLia
             catch (Exception e)
             {
                 log.Error("saveCustomerinfo failed", e);
-                ret = 3999;
+                ret = DraleLiaConstants.lpwUnknownError;
             }
             return ret;
         }
@@ -1028,7 +1028,7 @@ namespace DraleLia
         private int iReturncode = 0;
         private String sErrormessage = "";
         private String sKeys = "";
-        private int iNewWebActivationState = 2;
+        private int iNewWebActivationState = DraleLiaConstants.WEBACTIVATION_ACTIVATED;
         private int iAck = -1;
         private String sTicket = "";
 

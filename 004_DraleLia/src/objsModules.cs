@@ -209,7 +209,7 @@ namespace DraleLia
 			{
 				log.Error("clModule.readFromNodeList in config failed", ex);
 				// This is the same code ReadModules uses for a missing file.
-				iResult = 3002;
+				iResult = DraleLiaConstants.lpwLoadConfigFailed;
 			}
 			return iResult;
 		}   
@@ -278,13 +278,13 @@ namespace DraleLia
 				else
 				{
 					// The modules read above stay in the list even though 3003 is returned.
-					iResult = 3003;
+					iResult = DraleLiaConstants.lpwUnsufficientProjectData;
 					log.Error("clModules.ReadModules failed: unsufficient project data!");
 				}
 			}
 			else
 			{
-				iResult = 3002;
+				iResult = DraleLiaConstants.lpwLoadConfigFailed;
 				log.Error("clModules.ReadModules failed: file '" + sPath + "' doesn't exist!");
 			}
 			return iResult;
