@@ -207,11 +207,11 @@ namespace DraleLia
 		{
 			string sRetval = "";
 
-			string[] as1=InstCodes.Split(new char[] {';'});
+			string[] codes=InstCodes.Split(new char[] {';'});
 
-			if(type-1<as1.Length
+			if(type-1<codes.Length
 				&& type-1>=0)
-				sRetval=as1[type-1];
+				sRetval=codes[type-1];
 
 			log.Debug("getInstcodeNo(" + type +") returns '" + sRetval + "'.");
 			return sRetval;
@@ -327,16 +327,16 @@ namespace DraleLia
 				wr.getFieldByName("LPVersion").AsString=this.LPVersion;
 				wr.getFieldByName("Customername").AsString=this.Customername;
 				wr.getFieldByName("OEMname").AsString=de.renvonex.common.swbase.SWUtil.getNthSubstrDelimitedBy(
-					OEMName, "-+##.#", 1);
+					OEMName, DraleLiaConstants.DELIM_WS, 1);
 				wr.getFieldByName("Hostname").AsString=de.renvonex.common.swbase.SWUtil.getNthSubstrDelimitedBy(
-					OEMName, "-+##.#", 2);
+					OEMName, DraleLiaConstants.DELIM_WS, 2);
 
 				wr.getFieldByName("RunNo").AsInteger=this.RunNo;
 				wr.getFieldByName("ModuleID").AsString=this.Modulename;
 				wr.getFieldByName("IPAddress").AsString=ip;
 				wr.getFieldByName("RequestTime").AsDate=DateTime.Now;
 				wr.getFieldByName("Requesttype").AsInteger=this.Requesttype;
-				wr.getFieldByName("Result").AsInteger=3009;
+				wr.getFieldByName("Result").AsInteger=DraleLiaConstants.lpwDatabaseError;
 				wr.insertInstcodes(InstCodes);
 
 				if(!reqs.storeCollInDB(dbp))
