@@ -28,7 +28,7 @@ namespace DraleLia
 		public bool insertInstcodes(string codes)
 		{
 			bool bResult = true;
-			string[] codearray = codes.Split(Convert.ToChar(";"));
+			string[] codearray = codes.Split(';');
 			
 			for(int i = 0; i < codearray.Length; i++)
 			{

@@ -218,10 +218,10 @@ namespace DraleLia
 		                        case DraleLiaConstants.REQ_ACTIVATEMODULE:
 		                            {
 		                                string custName = req.Customername;
-		                                int iCopyProt1 = -1;
-		                                string instCode = req.getValidInstcode(wp.InstCodeTypes, ref iCopyProt1);
+		                                int iCopyProt = -1;
+		                                string instCode = req.getValidInstcode(wp.InstCodeTypes, ref iCopyProt);
 		                                retVal = doActivateModule(req.Projectname, req.Modulename, req.EntryKey,
-		                                    wp, custName, instCode, iCopyProt1, dw);
+		                                    wp, custName, instCode, iCopyProt, dw);
 		                                break;
 		                            }
 		                        case DraleLiaConstants.REQ_DEACTIVATELICENCE:
@@ -229,10 +229,10 @@ namespace DraleLia
 		                            break;
 		                        case DraleLiaConstants.REQ_CHECKLICENCE:
 		                            {
-		                                int iCopyProt2 = -1;
-		                                string instCode = req.getValidInstcode(wp.InstCodeTypes, ref iCopyProt2);
+		                                int iCopyProt = -1;
+		                                string instCode = req.getValidInstcode(wp.InstCodeTypes, ref iCopyProt);
 		                                retVal = doCheckLicence(req.Projectname, req.EntryKey, req.Modulename,
-		                                    req.Customername, iCopyProt2, instCode, wp, dw);
+		                                    req.Customername, iCopyProt, instCode, wp, dw);
 		                                break;
 		                            }
 		                        default:
@@ -360,9 +360,9 @@ namespace DraleLia
 						if (iErr == DraleLiaConstants.lpwNoError)
 						{
 							// store in output object
-							string keys12 = "";
-                            retVal.Returncode = algOutput.returnAndProtocollAnswerKeys(dbp, dw, ref keys12);
-							retVal.Keys = keys12;
+							string keys = "";
+                            retVal.Returncode = algOutput.returnAndProtocollAnswerKeys(dbp, dw, ref keys);
+							retVal.Keys = keys;
 							log.Debug("returnAndProtocollAnswerKeys returns " + Convert.ToString(retVal.Returncode));
 
 						} // ALG finished successfully

@@ -407,7 +407,7 @@ namespace de.renvonex.common.swbase
 				throw new System.UnauthorizedAccessException();
 			for (int i = 0; i < ci.Length; i++)
 			{
-				ParameterInfo[] pi = ((MethodBase)ci[i]).GetParameters();
+				ParameterInfo[] pi = ci[i].GetParameters();
 				if (pi.Length == 0)
 				{
 					ConstructorInfo cit = classType.GetConstructor(types);
@@ -432,7 +432,7 @@ namespace de.renvonex.common.swbase
 			if (totalAtParts < 0)
 			{
 				// An empty or null count query means no total, and the result is 0.
-				if (countQuery != null && !((new System.String(countQuery.ToCharArray())).Equals("")))
+				if (countQuery != null && !countQuery.Equals(""))
 				{
 					try
 					{
@@ -510,7 +510,7 @@ namespace de.renvonex.common.swbase
 			SWBaseObject returnobj = null;
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (this[i] == (System.Object) obj)
+				if (this[i] == obj)
 				{
 					returnobj = (SWBaseObject) this[i];
 					break;
@@ -686,7 +686,7 @@ namespace de.renvonex.common.swbase
 			bool returnbool = false;
 			for (int i = 0; i < this.Count; i++)
 			{
-				if (this[i] == (System.Object) obj)
+				if (this[i] == obj)
 				{
 					// The result is true only when obj is in the list and not marked deleted. It is
 					// false when obj is absent or deleted.
