@@ -20,10 +20,7 @@ Public Class Form1
         Next
     End Sub
 
-    ''' <summary>
-    ''' This handles SelectedIndexChanged, not Click.
-    ''' </summary>
-    Private Sub ToolStripComboBox1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
+    Private Sub ToolStripComboBox1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
 
         For Each rw As DataRow In dsreport.Tables(0).Rows
             ' Column 0 holds the display name, and columns 1 to 3 hold the source, the source type
@@ -145,7 +142,7 @@ Public Class Form1
 
     End Function
 
-    Private Sub ToolStripComboBox1_Click_1(sender As System.Object, e As System.EventArgs) Handles ToolStripComboBox1.Click
+    Private Sub ToolStripComboBox1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripComboBox1.Click
 
     End Sub
 End Class

@@ -134,8 +134,6 @@ Public Class ReportDesigner
 
             End If
 
-            Dim ds As New DataSet
-
             Dim DataSet As New DataSet
 
             Dim nH As New clsDatahandling
@@ -187,7 +185,7 @@ Public Class ReportDesigner
     ''' so Page_Load can restore them after the redirect.
     ''' </summary>
     Protected Sub RadListBox2_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RadListBox2.SelectedIndexChanged
-        Session("RadList1value") = Me.RadListBox1.SelectedValue
+        Session("RadList1Value") = Me.RadListBox1.SelectedValue
         Session("RadList2Value") = Me.RadListBox2.SelectedValue
         Dim h As New clsDatahandling
         Dim d As New DataSet
