@@ -13,7 +13,7 @@ if [ ${#need[@]} -gt 0 ]; then
   DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y "${need[@]}"
 fi
 
-dotnet build 004_DraleLia/DraleLia.csproj
+dotnet build DraleLia/DraleLia.csproj
 for t in DraleLia.Tests/DraleLia.Tests.csproj Lib.Tests/Lib.Tests.vbproj Web.Tests/Web.Tests.vbproj Desktop.Tests/Desktop.Tests.vbproj; do
   dotnet build "tests/$t"
 done

@@ -11,8 +11,8 @@ if [ -f run/sql.pid ]; then kill "$(cat run/sql.pid)" 2>/dev/null || true; rm -f
 if (echo >"/dev/tcp/127.0.0.1/$port") 2>/dev/null; then echo "port $port is in use" >&2; exit 1; fi
 if [ "${1:-}" = "--fresh" ]; then rm -f "$dbfile" "$dbfile-wal" "$dbfile-shm"; fi
 dotnet build -nologo -v q stubs/SqlServer/SqlServer.csproj >/dev/null
-args=(--port "$port" --db "$dbfile" --schema 004_DraleLia/src/App_Data/schema.sql)
-[ -f 004_DraleLia/src/App_Data/sampledata.sql ] && args+=(--data 004_DraleLia/src/App_Data/sampledata.sql)
+args=(--port "$port" --db "$dbfile" --schema DraleLia/src/App_Data/schema.sql)
+[ -f DraleLia/src/App_Data/sampledata.sql ] && args+=(--data DraleLia/src/App_Data/sampledata.sql)
 nohup dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll "${args[@]}" >run/sql.log 2>&1 &
 echo $! >run/sql.pid
 for _ in $(seq 1 100); do

@@ -1,21 +1,21 @@
 #!/usr/bin/env bash
-# Starts the web application 004_DraleLia (web service LpWs.asmx and admin pages) on
+# Starts the web application DraleLia (web service LpWs.asmx and admin pages) on
 # http://127.0.0.1:$WEB_PORT/ (default 8080): the SQL Server stand-in (kept database), then
 # fastcgi-mono-server4 on the web root (port $FCGI_PORT, default 9000) and nginx in front.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 port="${WEB_PORT:-8080}"
 fcgi="${FCGI_PORT:-9000}"
-root="$PWD/004_DraleLia/src"
+root="$PWD/DraleLia/src"
 run="$PWD/run"
 mkdir -p "$run"
 [ -f run/nginx.pid ] && kill "$(cat run/nginx.pid)" 2>/dev/null || true
 [ -f run/fastcgi.pid ] && kill "$(cat run/fastcgi.pid)" 2>/dev/null && sleep 1 || true
 [ -f run/sql.pid ] && kill -0 "$(cat run/sql.pid)" 2>/dev/null || scripts/start-sql.sh
 if (echo >"/dev/tcp/127.0.0.1/$fcgi") 2>/dev/null; then echo "port $fcgi is in use" >&2; exit 1; fi
-dotnet build -nologo -v q 004_DraleLia/DraleLia.csproj
+dotnet build -nologo -v q DraleLia/DraleLia.csproj
 dotnet build -nologo -v q stubs/AutoLicGenerator/AutoLicGenerator.csproj
-dotnet build -nologo -v q 004_DraleLia/src/App.vbproj
+dotnet build -nologo -v q DraleLia/src/App.vbproj
 cd "$root"
 MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:. /socket=tcp:127.0.0.1:"$fcgi" >"$run/fastcgi.log" 2>&1 &
 echo $! >"$run/fastcgi.pid"

@@ -2,7 +2,7 @@
 // speaks as much TDS 7.4 as the System.Data.SqlClient of Mono sends, and hands each statement
 // to SQLite (Microsoft.Data.Sqlite) on one database file. A new file gets the schema first.
 //
-//   dotnet SqlServer.dll --port 14330 --db run/lp.db --schema 004_DraleLia/src/App_Data/schema.sql [--data more.sql]
+//   dotnet SqlServer.dll --port 14330 --db run/lp.db --schema DraleLia/src/App_Data/schema.sql [--data more.sql]
 using System.Net;
 using System.Net.Sockets;
 using Microsoft.Data.Sqlite;

@@ -118,7 +118,7 @@ namespace DraleLia.Tests
 
             // the generator run from a folder whose path holds a space
             string gen = Path.Combine(dir, "gen dir"), built = Path.Combine(AppDomain.CurrentDomain.BaseDirectory,
-                "..", "..", "..", "..", "..", "004_DraleLia", "src", "App_Data", "gen");
+                "..", "..", "..", "..", "..", "DraleLia", "src", "App_Data", "gen");
             Directory.CreateDirectory(gen);
             foreach (string f in new[] { "AutoLicGenerator.exe", "config-autogenerator.xml" })
                 File.Copy(Path.Combine(built, f), Path.Combine(gen, f));

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 ''' <summary>The admin pages, used over HTTP against the web application that test.sh starts.</summary>
 Public Class AdminPagesTests
 
-    Private Shared ReadOnly WebRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "004_DraleLia", "src"))
+    Private Shared ReadOnly WebRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "DraleLia", "src"))
 
     <Fact>
     Public Sub DiverseAbfragenShowsTheChosenQuerySortedAndPaged()
